@@ -1,0 +1,8 @@
+/// <summary>
+/// Summary description for ActionCategory
+/// </summary>
+public enum ActionCategory
+{
+	DEFAULT,
+	USER_CONTROL_TASKS_SYNC,
+}

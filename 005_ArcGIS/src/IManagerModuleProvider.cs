@@ -1,0 +1,4 @@
+public interface IManagerModuleProvider
+{
+	IManagerModule GetManagerModule(string moduleId, string pathOfModule);
+}

@@ -1,0 +1,9 @@
+/// <summary>
+/// Summary description for IMigrationUtility
+/// </summary>
+public interface IMigrationUtility
+{
+	MigrationStatus GetMigrationStatus();
+	void PerformMigration();
+
+}

@@ -1,0 +1,7 @@
+using System;
+
+public interface ISOMServerStatus
+{
+	SOMServerStatusEnum Status { get; }
+	DateTime StartTime { get; }
+}

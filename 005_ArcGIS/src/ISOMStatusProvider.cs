@@ -1,0 +1,8 @@
+public interface ISOMStatusProvider
+{
+	ISOMServerStatus GetSOMStatusPollResponse();
+	ServerLevel GetSOMServerLevel();
+	ServerEdition GetSOMServerEdition();
+	string GetServerLogPath();
+	string GetSOMStartUpTime();
+}

@@ -1,0 +1,8 @@
+/// <summary>
+/// Summary description for MigrationStatus
+/// </summary>
+public enum MigrationStatus
+{
+	None,
+	MigrationRequired
+}

@@ -1,0 +1,9 @@
+/// <summary>
+/// Summary description for ProviderType
+/// </summary>
+public enum ProviderType
+{
+	Sql, 
+	Windows,
+	Custom
+}

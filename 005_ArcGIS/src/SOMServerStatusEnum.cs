@@ -1,0 +1,5 @@
+public enum SOMServerStatusEnum
+{
+	Online,
+	Offline
+}

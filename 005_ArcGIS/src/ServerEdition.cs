@@ -1,0 +1,6 @@
+public enum ServerEdition
+{
+	basic,
+	standard,
+	advanced,
+}

@@ -1,0 +1,5 @@
+public enum ServerLevel
+{
+    workgroup,
+    enterprise,
+}

@@ -1,0 +1,10 @@
+public enum ServicesBrowserItemType
+{
+	Root,
+	DataSource,
+	Folder,
+	MapResource,
+	GeocodeResource,
+	GeoprocessingResource
+	,ImageMapResource
+}

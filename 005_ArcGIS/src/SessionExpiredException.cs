@@ -1,0 +1,13 @@
+using System;
+
+public class SessionExpiredException : ApplicationException
+{
+    public SessionExpiredException()
+    {
+    }
+
+    public SessionExpiredException(string message)
+        : base(message)
+    {
+    }
+}
