@@ -1,0 +1,1 @@
+namespace ESRI.ArcGIS.ADF { }
