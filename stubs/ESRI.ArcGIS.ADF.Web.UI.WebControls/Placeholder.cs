@@ -1,1 +1,0 @@
-namespace ESRI.ArcGIS.ADF.Web.UI.WebControls { }
