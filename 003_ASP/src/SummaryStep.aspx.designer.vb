@@ -111,7 +111,7 @@ Partial Public Class Modules_Applications_Wizard_SummaryStep
 
     Protected Shadows ReadOnly Property ApplicationInstance() As Global.ASP.global_asax
         Get
-            Return CType(MyBase.ApplicationInstance, Global.ASP.global_asax)
+            Return CType(Me.Context.ApplicationInstance, Global.ASP.global_asax)
         End Get
     End Property
 End Class

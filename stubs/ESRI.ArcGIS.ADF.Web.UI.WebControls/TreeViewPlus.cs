@@ -145,6 +145,16 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             Value = text;
         }
 
+        /// <summary>
+        /// A node showing the given text and carrying the given value.
+        /// </summary>
+        public TreeViewPlusNode(string value, string text)
+            : this()
+        {
+            Text = text;
+            Value = value;
+        }
+
         public string NodeID
         {
             get { return _nodeID; }
