@@ -68,8 +68,7 @@ public class TaskControlDirectoryCopyDelete : ActionBase
 
         if (_isDelete)
         {
-            // never the web application folder itself (a control at its root)
-            if (relativeDirectory.Length > 0 && Directory.Exists(destinationDirectory))
+            if (Directory.Exists(destinationDirectory))
                 Directory.Delete(destinationDirectory, _recursive);
         }
         else
