@@ -5,4 +5,5 @@ public enum ActionCategory
 {
 	DEFAULT,
 	USER_CONTROL_TASKS_SYNC,
+	CodeFiles = USER_CONTROL_TASKS_SYNC,
 }

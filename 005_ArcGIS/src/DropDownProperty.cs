@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Web;
-using ESRI.ArcGIS.ADF.ApplicationBuilder.Common;
-using ESRI.ArcGIS.ADF.ApplicationBuilder.Diagnostics;
 using ESRI.ArcGIS.ADF.Web;
 using ESRI.ArcGIS.ADF.Web.DataSources;
 using System.Text;

@@ -28,6 +28,9 @@ public interface IWebConfigManager
 
 	List<ProviderListItem> GetCustomMembershipProviders(ISite site);
 	List<ProviderListItem> GetCustomRoleProviders(ISite site);
+	MembershipInfo GetDefaultMembershipProvider(ISite site);
+	RoleInfo GetDefaultRoleProvider(ISite site);
+	SmtpInfo GetSmtpSettings(ISite site);
 	bool IsRoleManagerEnabled(ISite site);
 	void SetRoleManagerEnabled(ISite site, bool enabled);
 	string GetDefaultProviderForRoles(ISite site);

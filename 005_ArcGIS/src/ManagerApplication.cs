@@ -6,6 +6,7 @@ using System.Xml;
 
 using System.Web;
 using System.Web.SessionState;
+using ESRI.ArcGIS.ADF.ApplicationBuilder;
 
 public abstract class ManagerApplication
 {

@@ -5,6 +5,7 @@ using System.Web.Security;
 using System.Web.UI;
 using System.Diagnostics;
 using System.IO;
+using ESRI.ArcGIS.ADF.ApplicationBuilder;
 
 public class ManagerModuleDefaultProvider : IManagerModuleProvider
 {

@@ -4,5 +4,6 @@
 public enum MigrationStatus
 {
 	None,
-	MigrationRequired
+	MigrationRequired,
+	NotCompleted = MigrationRequired
 }

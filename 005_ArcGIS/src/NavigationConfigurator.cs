@@ -8,7 +8,7 @@ using ESRI.ArcGIS.ADF.Web.UI.WebControls;
 using System.Web.Script.Serialization;
 using System.Text;
 
-public class NavigationConfigurator : CompositeControl, INamingContainer
+public class NavigationConfigurator : ESRI.ArcGIS.ADF.Web.UI.WebControls.CompositeControl, INamingContainer
 {
     #region Private members
 

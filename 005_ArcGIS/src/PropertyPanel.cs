@@ -103,6 +103,24 @@ public class PropertyPanel : ESRI.ArcGIS.ADF.Web.UI.WebControls.WebControl, IScr
         writer.AddStyleAttribute(HtmlTextWriterStyle.OverflowY, "auto");
     }
 
+    #region IScriptControl Members
+
+    public IEnumerable<ScriptDescriptor> GetScriptDescriptors()
+    {
+        // the same client component and properties RenderRuntime passes to $create
+        ScriptControlDescriptor descriptor = new ScriptControlDescriptor("ESRI.ADF.UI.PropertyPanel", ClientID);
+        descriptor.AddProperty("callbackFunctionString", CallbackFunctionString);
+        descriptor.AddScriptProperty("properties", GetPropertiesAsJSON());
+        return new ScriptDescriptor[] { descriptor };
+    }
+
+    public IEnumerable<ScriptReference> GetScriptReferences()
+    {
+        return new ScriptReference[] { new ScriptReference("~/Modules/Applications/javascript/ESRI.ADF.UI.PropertyPanel.js") };
+    }
+
+    #endregion
+
     public override string GetCallbackResult()
     {
         NameValueCollection sc = CallbackUtility.ParseStringIntoNameValueCollection(_callbackArg);

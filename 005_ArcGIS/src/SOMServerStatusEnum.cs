@@ -1,5 +1,6 @@
 public enum SOMServerStatusEnum
 {
 	Online,
-	Offline
+	Offline,
+	Connected = Online, Disconnected = Offline
 }

@@ -360,7 +360,7 @@ public class ServicesBrowser : CompositeControl
                 }
                 else
                 {
-                    WebControl webControlDefiner = definer as WebControl;
+                    System.Web.UI.WebControls.WebControl webControlDefiner = definer as System.Web.UI.WebControls.WebControl;
                     if (webControlDefiner == null)
                     {
                         Label label = new Label();
@@ -1257,7 +1257,7 @@ public class ServicesBrowser : CompositeControl
                     try
                     {
                         message = discoveryObject.GetResourceDetails(resourceInfo, loc, out loadedScriptTags);
-                        resultCollection.CopyFrom(Converter.ToCallbackResults(loadedScriptTags));
+                        resultCollection.CopyFrom(ESRI.ArcGIS.ADF.Web.UI.WebControls.Converter.ToCallbackResults(loadedScriptTags));
                     }
                     catch (Exception ex)
                     {

@@ -18,16 +18,13 @@ using ESRI.ArcGIS.ADF.Connection.AGS;
 using ESRI.ArcGIS.ADF.Connection;
 
 using ESRI.ArcGIS.ADF.ApplicationBuilder;
-using ESRI.ArcGIS.ADF.ApplicationBuilder.Actions;
 using ESRI.ArcGIS.ADF.ApplicationBuilder.Configuration;
 using ESRI.ArcGIS.ADF.Web;
-using ESRI.ArcGIS.ADF.ApplicationBuilder.Web;
 using ESRI.ArcGIS.ADF.Web.DataSources;
 using ESRI.ArcGIS.ADF.Web.Display;
 using ESRI.ArcGIS.ADF.Web.UI.WebControls;
 using ESRI.ArcGIS.ADF.Web.Geometry;
 using ESRI.ArcGIS.ADF.Web.Resources;
-using ESRI.ArcGIS.ADF.SiteBuilder.Resources;
 using System.Web.UI.WebControls.WebParts;
 using ESRI.ArcGIS.ADF.Manager;
 

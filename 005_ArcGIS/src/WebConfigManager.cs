@@ -353,6 +353,21 @@ public class WebConfigManager : IWebConfigManager
 
     }
 
+    public MembershipInfo GetDefaultMembershipProvider(ISite site)
+    {
+        return new MembershipInfo(GetWebConfigurationForSite(site));
+    }
+
+    public RoleInfo GetDefaultRoleProvider(ISite site)
+    {
+        return new RoleInfo(GetWebConfigurationForSite(site));
+    }
+
+    public SmtpInfo GetSmtpSettings(ISite site)
+    {
+        return new SmtpInfo(GetWebConfigurationForSite(site));
+    }
+
     public void CreateNewDB(ConnectionStringInfo connectionString, SqlFeatures features)
     {
 

@@ -4,10 +4,8 @@ namespace __ASP {
     using System.Web.Caching;
     using System.Web.SessionState;
     using System.Web.Profile;
-    using System.Data.Linq;
     using System.Xml.Xsl;
     using System.Web.UI;
-    using System.Web.UI.DataVisualization.Charting;
     using System.Web.UI.HtmlControls;
     using System.Web.UI.WebControls;
     using System.Web.UI.WebControls.WebParts;

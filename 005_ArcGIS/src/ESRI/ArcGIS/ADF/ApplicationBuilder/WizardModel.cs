@@ -23,6 +23,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
 		/// <summary>
 		/// Wizard was called to edit existing application.
 		/// </summary>
-		Edit
+		Edit,
+		NewApplication = New, EditApplication = Edit, EditSite = Edit
 	}
 }

@@ -53,7 +53,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
         /// </summary>
         public bool HasArcGISLocalDatasources() { return ApplicationModel.HasArcGISLocalDatasources(); }
       
-        public void ChangeWebApplicationIdentity(ESRI.ArcGIS.ADF.ApplicationBuilder.Identity iden)
+        public void ChangeWebApplicationIdentity(ESRI.ArcGIS.ADF.Identity iden)
         {
             _ApplicationModel.WebApplicationIdentity = iden;
         }

@@ -1,6 +1,5 @@
 using System;
 using System.Xml.Serialization;
-using ESRI.ArcGIS.ADF.ApplicationBuilder.Exceptions;
 using ESRI.ArcGIS.ADF.ApplicationBuilder;
 namespace ESRI.ArcGIS.ADF.ApplicationBuilder.Configuration
 {
