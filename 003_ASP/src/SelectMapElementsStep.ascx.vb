@@ -605,7 +605,7 @@ Partial Class Modules_Applications_Wizard_SelectMapElementsStep
                     applicationModel.WebPage.ZoomLevel.Visible = isVisible
                     applicationModel.WebPage.ZoomLevel.Map = If(String.IsNullOrEmpty(applicationModel.WebPage.Map.ID), "Map1", CurrentWebPage.Map.ID)
 
-                    CurrentWebPage.SetProperties.AddADFWebControlProperty(GetType(ESRI.ArcGIS.ADF.Web.UI.WebControls.ScaleBar), 0, "Map")
+                    CurrentWebPage.SetProperties.AddADFWebControlProperty(GetType(ESRI.ArcGIS.ADF.Web.UI.WebControls.ZoomLevel), 0, "Map")
                 ElseIf (isVisible = False) Then
                     applicationModel.WebPage.ZoomLevel = Nothing
                 Else
@@ -618,7 +618,7 @@ Partial Class Modules_Applications_Wizard_SelectMapElementsStep
                     applicationModel.WebPage.MapCopyrightText.Visible = isVisible
                     applicationModel.WebPage.MapCopyrightText.Map = If(String.IsNullOrEmpty(applicationModel.WebPage.Map.ID), "Map1", CurrentWebPage.Map.ID)
 
-                    CurrentWebPage.SetProperties.AddADFWebControlProperty(GetType(ESRI.ArcGIS.ADF.Web.UI.WebControls.ScaleBar), 0, "Map")
+                    CurrentWebPage.SetProperties.AddADFWebControlProperty(GetType(ESRI.ArcGIS.ADF.Web.UI.WebControls.MapCopyrightText), 0, "Map")
                 ElseIf (isVisible = False) Then
                     applicationModel.WebPage.MapCopyrightText = Nothing
                 Else

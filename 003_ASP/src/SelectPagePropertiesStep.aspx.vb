@@ -248,7 +248,7 @@ Partial Public Class Modules_Applications_Wizard_SelectPagePropertiesStep
     ''' Only Text and NavigateUrl trade places; Target and other properties stay with the position.
     ''' </summary>
     Private Shared Sub SwapLinks(ByVal link1 As MenuItem, ByVal link2 As MenuItem)
-        Dim tmp As New MenuItem(link1.Text, link1.NavigateUrl)
+        Dim tmp As New MenuItem(link1.Text, link1.Value, Nothing, link1.NavigateUrl)
         link1.Text = link2.Text
         link1.NavigateUrl = link2.NavigateUrl
         link2.Text = tmp.Text

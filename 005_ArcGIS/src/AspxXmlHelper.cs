@@ -279,8 +279,8 @@ public abstract class AspxXmlHelper
                         MethodInfo method = propInfo.PropertyType.GetMethod("Parse", BindingFlags.Public | BindingFlags.Static, null, new Type[] { typeof(string) }, null);
                         if (method != null)
                         {
-                            object attribValObj   = method.Invoke(null, new object[] { tmpObj });
-                            attribValue           = Convert.ToString(propInfo.GetValue(attribValObj, null));
+                            object attribValObj   = method.Invoke(null, new object[] { Convert.ToString(tmpObj) });
+                            attribValue           = Convert.ToString(attribValObj);
                         }
                         else
                         {
