@@ -10,7 +10,7 @@ Partial Public Class Login
         If Not IsPostBack Then
             ' If we are an AGS Standard that is Windows-Integrated, then set username and focus on password
             ' otherwise, set focus to username.  If there is a default username configured, set it.
-            If Not String.IsNullOrEmpty(Request.ServerVariables("LOGON_USER")) And _
+            If Not String.IsNullOrEmpty(Request.ServerVariables("LOGON_USER")) AndAlso _
                     System.Security.Principal.WindowsIdentity.GetCurrent().ImpersonationLevel = System.Security.Principal.TokenImpersonationLevel.Impersonation Then
                 ' Reached only when LOGON_USER is set and the current identity is impersonating.
                 Me.Login1.UserName = System.Security.Principal.WindowsIdentity.GetCurrent().Name

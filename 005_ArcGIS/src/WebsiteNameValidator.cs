@@ -28,7 +28,7 @@ public abstract class WebsiteNameValidator
 		}
 
 		//invalid chars
-		char[] invalidFileNameChars = Path.GetInvalidFileNameChars();			// includes the existing invalid file name characters ( '\', '/', ':', '*', '?', '"', '<', '>', '|' , 0x0 )
+		char[] invalidFileNameChars = "\\/:*?\"<>|\0".ToCharArray();			// includes the existing invalid file name characters ( '\', '/', ':', '*', '?', '"', '<', '>', '|' , 0x0 )
 		Array.Sort(invalidFileNameChars);
 		char[] additionalInvalidSiteNameChars = getAdditionalInvalidSiteNameChars();
 		Array.Sort(additionalInvalidSiteNameChars);

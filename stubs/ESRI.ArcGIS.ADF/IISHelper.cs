@@ -20,6 +20,7 @@ namespace ESRI.ArcGIS.ADF
     /// The file sits in the folder named by the appSetting "MetabaseFolder", else by the
     /// environment variable METABASE_FOLDER, else in the application's base directory.
     /// A site's location reads "IIS://host/W3SVC/id"; its root is that location + "/Root".
+    /// A relative Root is resolved against the folder of Metabase.xml.
     /// </summary>
     public static class IISHelper
     {
@@ -78,7 +79,8 @@ namespace ESRI.ArcGIS.ADF
                 return false;
             if (name == null)
             {
-                physicalPath = site.GetAttribute("Root");
+                // a relative root folder lies below the folder of Metabase.xml
+                physicalPath = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(MetabaseFile), site.GetAttribute("Root")));
                 return true;
             }
             XmlElement directory = FindDirectory(site, name);

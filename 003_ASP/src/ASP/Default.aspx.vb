@@ -8,6 +8,7 @@ Namespace ASP
     Public Class default_aspx
         Inherits Global.[Default]
         Implements System.Web.IHttpHandler
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
 

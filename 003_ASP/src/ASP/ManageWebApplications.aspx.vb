@@ -5,7 +5,7 @@ Imports System.Web.UI.HtmlControls
 Namespace ASP
     Partial Public Class modules_applications_managewebapplications_aspx
         Inherits Global.Applications_ManageWebApplications
-        Implements System.Web.IHttpHandler
+        Implements System.Web.IHttpHandler, System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' Page class for ManageWebApplications.aspx. It builds the whole control tree in code and

@@ -11,6 +11,7 @@ Namespace ASP
     ''' </summary>
     Public Class modules_applications_settings_aspx
         Inherits Global.Modules_Applications_Settings
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
         Private Shared __stringResource As Object

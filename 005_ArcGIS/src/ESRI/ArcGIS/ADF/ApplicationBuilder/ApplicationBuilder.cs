@@ -65,7 +65,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
 
                 foreach (string dir_i in allFolders)
                 {
-                    int lastBackslash = dir_i.LastIndexOf('\\');
+                    int lastBackslash = dir_i.LastIndexOfAny(new char[] { '\\', '/' });
                     string relativePath = @"\" + dir_i.Substring(lastBackslash + 1) + @"\";
 
 

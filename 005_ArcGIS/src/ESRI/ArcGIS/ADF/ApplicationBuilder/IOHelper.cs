@@ -15,7 +15,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
             string[] fullNameFilesOnSource = System.IO.Directory.GetFiles(sourceDir);
             foreach (string oneFileFullNameOnSource in fullNameFilesOnSource)
             {
-                int indexOfBackSlash = oneFileFullNameOnSource.LastIndexOf('\\');
+                int indexOfBackSlash = oneFileFullNameOnSource.LastIndexOfAny(new char[] { '\\', '/' });
                 String fileName = oneFileFullNameOnSource.Substring(indexOfBackSlash + 1);
                 if (overwriteFiles && File.Exists(System.IO.Path.Combine(destDir, fileName)))
                     File.Delete(System.IO.Path.Combine(destDir, fileName));
@@ -29,7 +29,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
                 {
                     foreach (string oneDirectoryFullNameOnSource in namesOfDirectoriesOnSource)
                     {
-                        int indexOfBackSlash = oneDirectoryFullNameOnSource.LastIndexOf('\\');
+                        int indexOfBackSlash = oneDirectoryFullNameOnSource.LastIndexOfAny(new char[] { '\\', '/' });
                         String directoryName = oneDirectoryFullNameOnSource.Substring(indexOfBackSlash + 1) + "\\";
                         System.IO.Directory.CreateDirectory(destDir + directoryName);
                         CopyDirectoryContents(oneDirectoryFullNameOnSource, destDir + directoryName, true, overwriteFiles);
