@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts the site on http://127.0.0.1:$PORT (default 8080): builds if needed, lays out the site's bin/,
-# then runs the application builder service (tcp 127.0.0.1:8090) and fastcgi-mono-server4 behind nginx
+# then runs the application builder service (tcp 127.0.0.1:8090), the GIS server stand-in (tcp 127.0.0.1:8095)
+# and fastcgi-mono-server4 behind nginx
 # in the background. "./start.sh stop" stops them.
 # Settings (environment): PORT, FCGI_PORT (default 9000), WINDOWS_USERS_FILE (sign-in users,
 # default 003_ASP/src/App_Data/users.txt), METABASE_FOLDER (web server stand-in, default 003_ASP/src/App_Data),
@@ -13,7 +14,7 @@ PORT=${PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-9000}
 
 stop() {
-  for name in nginx fastcgi service; do
+  for name in nginx fastcgi service gisserver; do
     if [ -f "$RUN/$name.pid" ]; then
       pid=$(cat "$RUN/$name.pid")
       kill "$pid" 2>/dev/null || true
@@ -38,10 +39,11 @@ fi
 # build when the page assembly is missing or older than a source file
 OUT=$SITE/bin/Debug/net48
 SVC=$ROOT/005_ArcGIS/service/bin/Debug/net48
-if [ ! -f "$OUT/App.dll" ] || [ ! -f "$SVC/ApplicationBuilderService.exe" ] || [ -n "$(find "$ROOT"/00* "$ROOT/stubs" \( -name obj -o -name bin \) -prune -o \
+GIS=$ROOT/stubs/GISServer/bin/Debug/net48
+if [ ! -f "$OUT/App.dll" ] || [ ! -f "$SVC/ApplicationBuilderService.exe" ] || [ ! -f "$GIS/GISServer.exe" ] || [ -n "$(find "$ROOT"/00* "$ROOT/stubs" \( -name obj -o -name bin \) -prune -o \
      -type f \( -name '*.cs' -o -name '*.vb' -o -name '*.resx' -o -name '*proj' -o -name '*.targets' -o -name '*.html' \) \
      -newer "$OUT/App.dll" -print -quit)" ]; then
-  (cd "$ROOT" && dotnet build 003_ASP/src/App.vbproj && dotnet build 005_ArcGIS/service/ApplicationBuilderService.csproj)
+  (cd "$ROOT" && dotnet build 003_ASP/src/App.vbproj && dotnet build 005_ArcGIS/service/ApplicationBuilderService.csproj && dotnet build stubs/GISServer/GISServer.csproj)
 fi
 
 # lay out: the site root is 003_ASP/src and its bin/ gets the assemblies; the sign-in stand-in
@@ -61,6 +63,9 @@ export METABASE_FOLDER=${METABASE_FOLDER:-$SITE/App_Data}
 
 nohup mono "$SVC/ApplicationBuilderService.exe" >"$RUN/service.log" 2>&1 &
 echo $! >"$RUN/service.pid"
+
+GIS_SERVER_RUN_DIR=$RUN nohup mono "$GIS/GISServer.exe" >"$RUN/gisserver.out" 2>&1 &
+echo $! >"$RUN/gisserver.pid"
 
 nohup fastcgi-mono-server4 /applications=/:"$SITE" /socket=tcp:127.0.0.1:"$FCGI_PORT" \
   >"$RUN/fastcgi.log" 2>&1 &
