@@ -191,9 +191,9 @@ Partial Class [Default]
                     "Sys.Application.add_init(ManagerApplication.OnPageLoad);", _
                     appTitle, ModulesSerializedAsJSONString, ApplicationHelpTopicsSerializedAsJSONString, HelpFileLocation, SelectedModuleId, LogoImageUrl)
         ScriptManager.RegisterStartupScript(Me, Me.GetType(), "startup", startupScript, True)
-        ' This assumes the first control in Head1 is the page title. If it is not, TryCast gives
-        ' Nothing and setting Text throws.
-        TryCast(Head1.Controls(0), HtmlTitle).Text = appTitle
+        ' The title is set through Head1, as Mono puts the theme's stylesheet link before the
+        ' title control.
+        Head1.Title = appTitle
     End Sub
 
     Protected Overrides Sub CreateChildControls()
