@@ -372,7 +372,7 @@ public abstract class ApplicationMigration {
             // Migrate All files and directories in this directory except (specifically) for those in the present design
             string[] dirs = System.IO.Directory.GetDirectories(directoryPath);
             foreach (string dir in dirs) {
-                int index = dir.LastIndexOf('\\');
+                int index = dir.LastIndexOfAny(new char[] { '\\', '/' });
                 string dirName = "\\" + dir.Substring(index + 1) + "\\";
                 if (dirName.IndexOf(backupFolder) > -1) {
                     //do nothing
@@ -399,7 +399,7 @@ public abstract class ApplicationMigration {
     private static void CopyDirectoryContents(string sourceDir, string destDir, bool recursiveCopy) {
         string[] files = System.IO.Directory.GetFiles(sourceDir);
         foreach (string oldFile in files) {
-            int index = oldFile.LastIndexOf('\\');
+            int index = oldFile.LastIndexOfAny(new char[] { '\\', '/' });
             string fileName = oldFile.Substring(index + 1);
             string destFile = destDir + fileName + ".bak";
 
@@ -409,7 +409,7 @@ public abstract class ApplicationMigration {
             string[] dirs = System.IO.Directory.GetDirectories(sourceDir);
             if (dirs.Length > 0) {
                 foreach (string dir in dirs) {
-                    int index = dir.LastIndexOf('\\');
+                    int index = dir.LastIndexOfAny(new char[] { '\\', '/' });
                     string dirName = dir.Substring(index + 1) + "\\";
                     System.IO.Directory.CreateDirectory(destDir + dirName);
                     CopyDirectoryContents(dir, destDir + dirName, true);

@@ -66,7 +66,7 @@ public class MigrationUtility : IMigrationUtility
 					sw.Write(migrationLog);
 					sw.Close();
 
-					dirInfo.Delete();
+					dirInfo.Delete(true);
 					EventLog.WriteEntry("ArcGIS Server Manager", "Moved App_Data Files successfully");
 				}
 
@@ -187,6 +187,7 @@ public class MigrationUtility : IMigrationUtility
 				site.Host = host;
 				string portText = GetChildNodeText(webappNode, "Port");
 				int port = String.IsNullOrEmpty(portText) ? 80 : System.Convert.ToInt32(portText);
+				site.Port = port;
 				string httpScheme = GetChildNodeText(webappNode, "HttpScheme");
 				site.HttpScheme = String.IsNullOrEmpty(httpScheme) ? "http://" : httpScheme;
 				string internetHost = GetChildNodeText(webappNode, "InternetHost");

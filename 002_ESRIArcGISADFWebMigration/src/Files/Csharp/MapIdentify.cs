@@ -1,0 +1,4 @@
+// The identify tool.
+public class MapIdentify
+{
+}

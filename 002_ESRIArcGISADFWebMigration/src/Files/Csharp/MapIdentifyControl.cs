@@ -1,0 +1,4 @@
+// The identify tool's control.
+public class MapIdentifyControl : System.Web.UI.Control
+{
+}

@@ -1,0 +1,1 @@
+<%@ Control Language="C#" AutoEventWireup="true" CodeFile="Measure.ascx.cs" Inherits="Measure" %>

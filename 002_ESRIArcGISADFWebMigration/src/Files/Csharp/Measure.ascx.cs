@@ -1,0 +1,4 @@
+// The measure tool.
+public partial class Measure : System.Web.UI.UserControl
+{
+}

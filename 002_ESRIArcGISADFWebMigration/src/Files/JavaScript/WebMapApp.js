@@ -1,0 +1,1 @@
+// The web mapping application's script.

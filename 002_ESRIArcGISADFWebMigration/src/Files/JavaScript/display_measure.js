@@ -1,0 +1,1 @@
+// The measure tool's script.

@@ -1,0 +1,3 @@
+' The identify tool.
+Public Class MapIdentify
+End Class

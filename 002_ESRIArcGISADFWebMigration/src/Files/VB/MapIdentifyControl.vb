@@ -1,0 +1,4 @@
+' The identify tool's control.
+Public Class MapIdentifyControl
+    Inherits System.Web.UI.Control
+End Class

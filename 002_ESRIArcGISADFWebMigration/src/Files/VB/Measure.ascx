@@ -1,0 +1,1 @@
+<%@ Control Language="VB" AutoEventWireup="false" CodeFile="Measure.ascx.vb" Inherits="Measure" %>
