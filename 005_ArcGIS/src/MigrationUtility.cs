@@ -133,8 +133,8 @@ public class MigrationUtility : IMigrationUtility
 			DataSourceInfo arcGISVDirCon = new DataSourceInfo(hostVDirUrl, null,
 				"ArcGIS Server Internet");
 
-			//default to hitting the esri site 
-			DataSourceInfo arcGISInternetCon = new DataSourceInfo("http://server.arcgisonline.com/v93", null,
+			//default to the online services (appSetting ArcGISOnline_EndPoint, which the services browser knows them by)
+			DataSourceInfo arcGISInternetCon = new DataSourceInfo(AppSettings.ArcGISOnline_EndPoint, null,
 				"ArcGIS Server Internet");
 
 			connectionsToMigrate.Add(arcGISInternetCon);

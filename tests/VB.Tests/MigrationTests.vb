@@ -97,6 +97,10 @@ Public Class MigrationTests
                     Dim sources As String = File.ReadAllText(DataFile("ServerConnectionInfo.xml"))
                     Assert.Contains("<DataSource Type=""ArcIMS"" Definition=""imshost@5300"" Identity=""maps\bob:pw"" />", sources)
                     Assert.Contains("<DataSource Type=""ArcGIS Server Local"" Definition=""gishost"" />", sources)
+                    Dim settings As New XmlDocument()
+                    settings.Load(Path.Combine(_site.Root, "003_ASP", "src", "web.config"))
+                    Dim online As String = settings.SelectSingleNode("//appSettings/add[@key='ArcGISOnline_EndPoint']/@value").Value
+                    Assert.Contains("<DataSource Type=""ArcGIS Server Internet"" Definition=""" & online & """ />", sources)
                     Dim sites As String = File.ReadAllText(DataFile("Sites.xml"))
                     Assert.Matches("<Name>Parcels</Name>\s*<Host>localhost</Host>\s*<Port>8085</Port>", sites)
                     Assert.Contains("<ADFVersion>9.2.0.0</ADFVersion>", sites)
