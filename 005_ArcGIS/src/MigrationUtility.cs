@@ -66,7 +66,7 @@ public class MigrationUtility : IMigrationUtility
 					sw.Write(migrationLog);
 					sw.Close();
 
-					dirInfo.Delete();
+					dirInfo.Delete(true);
 					EventLog.WriteEntry("ArcGIS Server Manager", "Moved App_Data Files successfully");
 				}
 
@@ -133,8 +133,8 @@ public class MigrationUtility : IMigrationUtility
 			DataSourceInfo arcGISVDirCon = new DataSourceInfo(hostVDirUrl, null,
 				"ArcGIS Server Internet");
 
-			//default to hitting the esri site 
-			DataSourceInfo arcGISInternetCon = new DataSourceInfo("http://server.arcgisonline.com/v93", null,
+			//default to the online services (appSetting ArcGISOnline_EndPoint, which the services browser knows them by)
+			DataSourceInfo arcGISInternetCon = new DataSourceInfo(AppSettings.ArcGISOnline_EndPoint, null,
 				"ArcGIS Server Internet");
 
 			connectionsToMigrate.Add(arcGISInternetCon);
@@ -187,6 +187,7 @@ public class MigrationUtility : IMigrationUtility
 				site.Host = host;
 				string portText = GetChildNodeText(webappNode, "Port");
 				int port = String.IsNullOrEmpty(portText) ? 80 : System.Convert.ToInt32(portText);
+				site.Port = port;
 				string httpScheme = GetChildNodeText(webappNode, "HttpScheme");
 				site.HttpScheme = String.IsNullOrEmpty(httpScheme) ? "http://" : httpScheme;
 				string internetHost = GetChildNodeText(webappNode, "InternetHost");
