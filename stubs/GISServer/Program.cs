@@ -5,10 +5,12 @@
 //   ServerLevel=workgroup, ServerEdition=basic (the lowest licence; nothing here sets another),
 //   ServerLogPath=<its log file>, StartTime=<when it started>.
 // Its log file is GISServer.log in its run folder: GIS_SERVER_RUN_DIR, or the folder of the program.
+// It also serves the services of its catalogue over HTTP (see Services.cs).
 using System;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
+using System.Threading;
 
 public static class Program
 {
@@ -26,6 +28,12 @@ public static class Program
         Directory.CreateDirectory(runFolder);
         string logPath = Path.GetFullPath(Path.Combine(runFolder, "GISServer.log"));
         DateTime startTime = DateTime.Now;
+
+        string catalog = Environment.GetEnvironmentVariable("GIS_SERVER_CATALOG");
+        if (string.IsNullOrEmpty(catalog))
+            catalog = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Catalog.xml");
+        string httpPort = Environment.GetEnvironmentVariable("GIS_SERVER_HTTP_PORT");
+        new Thread(() => Services.Serve(string.IsNullOrEmpty(httpPort) ? "8096" : httpPort, Path.GetFullPath(catalog), message => Log(logPath, message))) { IsBackground = true }.Start();
 
         TcpListener listener = new TcpListener(IPAddress.Loopback, int.Parse(port));
         listener.Start();
@@ -45,8 +53,11 @@ public static class Program
         }
     }
 
+    private static readonly object LogLock = new object();
+
     private static void Log(string logPath, string message)
     {
-        File.AppendAllText(logPath, DateTime.Now.ToString("o") + " " + message + Environment.NewLine);
+        lock (LogLock)
+            File.AppendAllText(logPath, DateTime.Now.ToString("o") + " " + message + Environment.NewLine);
     }
 }
