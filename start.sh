@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts the site on http://127.0.0.1:$PORT (default 8080): builds if needed, lays out the site's bin/,
-# then runs the application builder service (tcp 127.0.0.1:8090), the GIS server stand-in (tcp 127.0.0.1:8095)
+# then runs the application builder service (tcp 127.0.0.1:8090), the GIS server stand-in (tcp 127.0.0.1:8095;
+# its services on http://127.0.0.1:8096, catalogue GIS_SERVER_CATALOG, default stubs/GISServer/Catalog.xml)
 # and fastcgi-mono-server4 behind nginx
 # in the background. "./start.sh stop" stops them.
 # Settings (environment): PORT, FCGI_PORT (default 9000), WINDOWS_USERS_FILE (sign-in users,
@@ -64,7 +65,7 @@ export METABASE_FOLDER=${METABASE_FOLDER:-$SITE/App_Data}
 nohup mono "$SVC/ApplicationBuilderService.exe" >"$RUN/service.log" 2>&1 &
 echo $! >"$RUN/service.pid"
 
-GIS_SERVER_RUN_DIR=$RUN nohup mono "$GIS/GISServer.exe" >"$RUN/gisserver.out" 2>&1 &
+GIS_SERVER_CATALOG=${GIS_SERVER_CATALOG:-$ROOT/stubs/GISServer/Catalog.xml} GIS_SERVER_RUN_DIR=$RUN nohup mono "$GIS/GISServer.exe" >"$RUN/gisserver.out" 2>&1 &
 echo $! >"$RUN/gisserver.pid"
 
 nohup fastcgi-mono-server4 /applications=/:"$SITE" /socket=tcp:127.0.0.1:"$FCGI_PORT" \

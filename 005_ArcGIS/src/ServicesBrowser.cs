@@ -1057,8 +1057,12 @@ public class ServicesBrowser : CompositeControl
         {
             // Need to ensure that the child controls are built early
             EnsureChildControls();
-            List<ServicesBrowserItem> items = PopulateDataSources(DataSources);
-            LoadInitialBrowserContent(items);
+            // not on a callback: the data sources' resources found by an earlier callback stay in the trees
+            if (!Page.IsCallback)
+            {
+                List<ServicesBrowserItem> items = PopulateDataSources(DataSources);
+                LoadInitialBrowserContent(items);
+            }
         }
         AddDataSourceDefinersAndTypes();
     }

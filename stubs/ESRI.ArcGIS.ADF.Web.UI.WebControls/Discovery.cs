@@ -7,6 +7,8 @@
 // a web control implementing IDataSourceDefiner (see DataSourceDefinerWeb); the data source class
 // implements IGISDataSource and has a parameterless constructor.
 //
+// GISServerDefiner is the definer of the GIS server stand-in's data source type (see its comment).
+//
 // A configurable resource definition is a list "name=value;name=value": each pair is one
 // configuration parameter.
 using System;
@@ -80,6 +82,62 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         {
             if (DefinitionCanceled != null)
                 DefinitionCanceled(this, e);
+        }
+    }
+
+    /// <summary>
+    /// Definer of a data source of the GIS server stand-in (ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource):
+    /// the url of the server's services and an optional identity. It renders a box for each and two
+    /// buttons; its callback argument "EventArg=define&amp;definition=..&amp;user=..&amp;password=..&amp;domain=.."
+    /// (values URI-encoded) completes the definition, "EventArg=cancel" cancels it.
+    /// </summary>
+    public class GISServerDefiner : DataSourceDefinerWeb
+    {
+        public override DataSourceInfoTree GetDataSourceInfo(bool includeResources, out string error)
+        {
+            error = string.Empty;
+            try
+            {
+                ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource dataSource = new ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource();
+                dataSource.DataSourceDefinition = Definition;
+                return dataSource.GetDataSourceInfoTree(new DataSourceInfo(Definition, Identity, DataSourceType), ResourceTypes, includeResources);
+            }
+            catch (Exception ex)
+            {
+                error = ex.Message;
+                return null;
+            }
+        }
+
+        protected override void RenderContents(HtmlTextWriter writer)
+        {
+            string send = "var argument='EventArg={0}'{1};var context=null;" + CallbackFunctionString + ";return false;";
+            string fields = string.Empty;
+            foreach (string field in new string[] { "definition", "user", "password", "domain" })
+            {
+                writer.Write("<input type=\"{0}\" id=\"{1}_{2}\" />", field == "password" ? "password" : "text", ClientID, field);
+                fields += string.Format("+'&{0}='+encodeURIComponent(document.getElementById('{1}_{0}').value)", field, ClientID);
+            }
+            writer.Write("<input type=\"button\" value=\"OK\" onclick=\"{0}\" />", System.Web.HttpUtility.HtmlAttributeEncode(string.Format(send, "define", fields)));
+            writer.Write("<input type=\"button\" value=\"Cancel\" onclick=\"{0}\" />", System.Web.HttpUtility.HtmlAttributeEncode(string.Format(send, "cancel", string.Empty)));
+        }
+
+        public override string GetCallbackResult()
+        {
+            System.Collections.Specialized.NameValueCollection arguments = CallbackUtility.ParseStringIntoNameValueCollection(_callbackArg);
+            if (arguments["EventArg"] == "define")
+            {
+                Definition = Uri.UnescapeDataString(arguments["definition"] ?? string.Empty);
+                string user = Uri.UnescapeDataString(arguments["user"] ?? string.Empty);
+                Identity = user.Length == 0 ? null : new Identity(user, Uri.UnescapeDataString(arguments["password"] ?? string.Empty),
+                    Uri.UnescapeDataString(arguments["domain"] ?? string.Empty));
+                OnDefinitionCompleted(EventArgs.Empty);
+            }
+            else if (arguments["EventArg"] == "cancel")
+            {
+                OnDefinitionCanceled(EventArgs.Empty);
+            }
+            return base.GetCallbackResult();
         }
     }
 
@@ -172,8 +230,7 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         }
 
         /// <summary>
-        /// The live resource of an item. The data source interface of this stand-in has no way to
-        /// open a resource, so this always fails with the reason (kept on the item).
+        /// The live resource of an item, opened through a data source of its type.
         /// </summary>
         internal static IGISResource CreateResource(GISResourceItem item)
         {
@@ -182,8 +239,7 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
                 throw new InvalidOperationException(string.Format("The resource item '{0}' has no data source.", item.Name));
             IGISDataSource dataSource = CreateDataSourceInstance(item.Name, new DataSourceInfo(definition.DataSourceDefinition,
                 ESRI.ArcGIS.ADF.Identity.FromString(definition.Identity), definition.DataSourceType));
-            throw new NotSupportedException(string.Format("The data source '{0}' of type '{1}' cannot open the resource '{2}'.",
-                dataSource.DataSourceDefinition, definition.DataSourceType, definition.ResourceDefinition));
+            return dataSource.CreateResource(definition.ResourceDefinition, item.Name);
         }
 
         /// <summary>

@@ -147,13 +147,41 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         public LayerDefinitionCollection LayerDefinitions { get; set; }
 
         /// <summary>
-        /// Makes sure the layer definitions exist and marks them updated for the caller.
+        /// Rebuilds the layer definitions from the layers of the resource (created first when there
+        /// is none): one node per layer, named after it, nested as its group layers are. A layer
+        /// keeps the definition it had at the same place; a new one gets a format of its fields.
+        /// Marks them updated for the caller.
         /// </summary>
         public void UpdateLayerDefinitions()
         {
-            if (LayerDefinitions == null)
-                LayerDefinitions = new LayerDefinitionCollection();
+            InitializeResource();
+            ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.MapResource resource = Resource as ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.MapResource;
+            LayerDefinitionCollection definitions = new LayerDefinitionCollection();
+            if (resource != null)
+                AddLayerDefinitions(definitions.Nodes, resource.Layers, LayerDefinitions == null ? null : LayerDefinitions.Nodes);
+            else if (LayerDefinitions != null)
+                definitions = LayerDefinitions;
+            LayerDefinitions = definitions;
             LayerDefinitions.Updated = true;
+        }
+
+        private static void AddLayerDefinitions(List<TreeNode<LayerDefinition>> nodes, List<ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.LayerInfo> layers, List<TreeNode<LayerDefinition>> previous)
+        {
+            foreach (ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.LayerInfo layer in layers)
+            {
+                TreeNode<LayerDefinition> before = previous == null ? null : previous.Find(n => n.Text == layer.Name);
+                LayerDefinition definition = before == null ? null : before.Data;
+                if (definition == null)
+                {
+                    definition = new LayerDefinition();
+                    definition.LayerFormat.Title = layer.Name;
+                    foreach (string field in layer.Fields)
+                        definition.LayerFormat.Fields.Add(new LayerFormatField { Name = field, Alias = field, Visible = true });
+                }
+                TreeNode<LayerDefinition> node = new TreeNode<LayerDefinition>(layer.Name, definition);
+                AddLayerDefinitions(node.Nodes, layer.Layers, before == null ? null : before.Nodes);
+                nodes.Add(node);
+            }
         }
 
         public override object Clone()

@@ -221,6 +221,8 @@ namespace ESRI.ArcGIS.ADF.Web.DataSources
         string DataSourceDefinition { get; set; }
         /// <summary>The identity as written by ESRI.ArcGIS.ADF.Identity.ToString.</summary>
         string Identity { get; set; }
+        /// <summary>Opens the resource (service) of the data source that the definition names.</summary>
+        IGISResource CreateResource(string resourceDefinition, string name);
     }
 
     /// <summary>
