@@ -283,7 +283,8 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         [Browsable(false)]
         public TreeViewPlusNode SelectedNode
         {
-            get { return StateManager["SelectedNode"] as TreeViewPlusNode; }
+            // through Nodes first, so that the nodes of an earlier request belong to this tree
+            get { return Nodes == null ? null : StateManager["SelectedNode"] as TreeViewPlusNode; }
             set { StateManager["SelectedNode"] = value; }
         }
 
