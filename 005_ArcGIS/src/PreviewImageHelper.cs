@@ -100,7 +100,8 @@ public abstract class PreviewImageHelper
 		      accessPermission = new System.Security.Permissions.FileIOPermission(access, imagePath);
           accessPermission.Demand();
 
-          mapImage.GetImage().Save(imagePath);
+          // the image saves through GDI+, which takes the path as it is: its folder separator made this platform's
+          mapImage.GetImage().Save(imagePath.Replace('\\', Path.DirectorySeparatorChar));
           created = true;
         }
         finally
