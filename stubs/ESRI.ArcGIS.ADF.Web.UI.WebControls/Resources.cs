@@ -39,6 +39,25 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         {
             return (GISResourceItemDefinition)MemberwiseClone();
         }
+
+        /// <summary>
+        /// Reads what ToString writes (how a page's markup keeps the definition).
+        /// </summary>
+        public static GISResourceItemDefinition Parse(string text)
+        {
+            System.Collections.Specialized.NameValueCollection values = System.Web.HttpUtility.ParseQueryString(text ?? string.Empty);
+            return new GISResourceItemDefinition(values["DataSourceType"], values["DataSourceDefinition"], values["Identity"], values["ResourceDefinition"]);
+        }
+
+        /// <summary>
+        /// "DataSourceType=..&amp;DataSourceDefinition=..&amp;Identity=..&amp;ResourceDefinition=.." (values URL-encoded).
+        /// </summary>
+        public override string ToString()
+        {
+            return string.Format("DataSourceType={0}&DataSourceDefinition={1}&Identity={2}&ResourceDefinition={3}",
+                Uri.EscapeDataString(DataSourceType ?? string.Empty), Uri.EscapeDataString(DataSourceDefinition ?? string.Empty),
+                Uri.EscapeDataString(Identity ?? string.Empty), Uri.EscapeDataString(ResourceDefinition ?? string.Empty));
+        }
     }
 
     /// <summary>
@@ -395,6 +414,55 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
     {
         /// <summary>Set when the definitions were refreshed and not yet shown.</summary>
         public bool Updated { get; set; }
+
+        /// <summary>
+        /// Reads what ToString writes (how a page's markup keeps the definitions).
+        /// </summary>
+        public static LayerDefinitionCollection Parse(string text)
+        {
+            LayerDefinitionCollection definitions = new LayerDefinitionCollection();
+            object[] nodes = new JavaScriptSerializer().DeserializeObject(string.IsNullOrEmpty(text) ? "[]" : text) as object[];
+            ReadNodes(definitions.Nodes, nodes);
+            return definitions;
+        }
+
+        private static void ReadNodes(List<TreeNode<LayerDefinition>> nodes, object[] json)
+        {
+            foreach (Dictionary<string, object> entry in json ?? new object[0])
+            {
+                LayerDefinition definition = null;
+                if (entry["format"] != null)
+                {
+                    definition = new LayerDefinition();
+                    definition.LayerFormat.FromJson(entry["format"] as Dictionary<string, object>);
+                }
+                TreeNode<LayerDefinition> node = new TreeNode<LayerDefinition>(entry["text"] as string, definition);
+                ReadNodes(node.Nodes, entry["nodes"] as object[]);
+                nodes.Add(node);
+            }
+        }
+
+        /// <summary>
+        /// The layers as JSON: [{"text":..,"format":(LayerFormat.ToJson or null),"nodes":[..]}].
+        /// </summary>
+        public override string ToString()
+        {
+            return new JavaScriptSerializer().Serialize(WriteNodes(Nodes));
+        }
+
+        private static List<Dictionary<string, object>> WriteNodes(List<TreeNode<LayerDefinition>> nodes)
+        {
+            List<Dictionary<string, object>> json = new List<Dictionary<string, object>>();
+            foreach (TreeNode<LayerDefinition> node in nodes)
+            {
+                Dictionary<string, object> entry = new Dictionary<string, object>();
+                entry["text"] = node.Text;
+                entry["format"] = node.Data == null ? null : new JavaScriptSerializer().DeserializeObject(node.Data.LayerFormat.ToJson());
+                entry["nodes"] = WriteNodes(node.Nodes);
+                json.Add(entry);
+            }
+            return json;
+        }
     }
 
     /// <summary>

@@ -116,6 +116,45 @@ namespace ESRI.ArcGIS.ADF.Web
             get { return _imageDescriptor; }
             set { _imageDescriptor = value; }
         }
+
+        /// <summary>
+        /// Reads what ToString writes (how a page's markup keeps the settings).
+        /// </summary>
+        public static DisplaySettings Parse(string text)
+        {
+            System.Collections.Specialized.NameValueCollection values = HttpUtility.ParseQueryString(text ?? string.Empty);
+            DisplaySettings settings = new DisplaySettings();
+            System.Globalization.CultureInfo invariant = System.Globalization.CultureInfo.InvariantCulture;
+            if (values["Visible"] != null)
+                settings.Visible = bool.Parse(values["Visible"]);
+            if (values["Transparency"] != null)
+                settings.Transparency = float.Parse(values["Transparency"], invariant);
+            if (!string.IsNullOrEmpty(values["EnableDynamicTiling"]))
+                settings.EnableDynamicTiling = bool.Parse(values["EnableDynamicTiling"]);
+            if (values["ImageFormat"] != null)
+            {
+                settings.ImageDescriptor = new ImageDescriptor((ImageFormat)Enum.Parse(typeof(ImageFormat), values["ImageFormat"]),
+                    int.Parse(values["Width"], invariant), int.Parse(values["Height"], invariant));
+                settings.ImageDescriptor.TransparentBackground = bool.Parse(values["TransparentBackground"]);
+                settings.ImageDescriptor.TransparentColor = ColorTranslator.FromHtml(values["TransparentColor"]);
+            }
+            return settings;
+        }
+
+        /// <summary>
+        /// "Visible=..&amp;Transparency=..&amp;EnableDynamicTiling=..&amp;ImageFormat=..&amp;Width=..&amp;Height=..&amp;TransparentBackground=..&amp;TransparentColor=.."
+        /// (values URL-encoded).
+        /// </summary>
+        public override string ToString()
+        {
+            string text = string.Format(System.Globalization.CultureInfo.InvariantCulture, "Visible={0}&Transparency={1}&EnableDynamicTiling={2}",
+                _visible, _transparency, _enableDynamicTiling);
+            if (_imageDescriptor != null)
+                text += string.Format(System.Globalization.CultureInfo.InvariantCulture, "&ImageFormat={0}&Width={1}&Height={2}&TransparentBackground={3}&TransparentColor={4}",
+                    _imageDescriptor.ImageFormat, _imageDescriptor.Width, _imageDescriptor.Height, _imageDescriptor.TransparentBackground,
+                    HttpUtility.UrlEncode(ColorTranslator.ToHtml(_imageDescriptor.TransparentColor)));
+            return text;
+        }
     }
 
     /// <summary>
