@@ -2079,7 +2079,7 @@ public class ServicesBrowser : CompositeControl
         else
         {
             string[] components = itemValue.Split('/');
-            if (components.Length < 2)
+            if (components.Length < 3)
             {
                 return ServicesBrowserItemType.DataSource;
             }
