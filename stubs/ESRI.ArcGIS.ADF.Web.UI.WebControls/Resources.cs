@@ -96,10 +96,18 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             get { return _initializationFailure; }
         }
 
+        /// <summary>
+        /// Whether the resource cannot be created; asked before any attempt, it makes the first one.
+        /// </summary>
         [Browsable(false)]
         public bool FailedToInitialize
         {
-            get { return _initializationFailure != null; }
+            get
+            {
+                if (_resource == null && _initializationFailure == null)
+                    InitializeResource();
+                return _initializationFailure != null;
+            }
         }
 
         /// <summary>
