@@ -92,10 +92,14 @@ Public Class SelectLayersStepTests
     End Sub
 
     <Fact>
-    Public Sub AddingAServerStoresItAndRemovingItForgetsIt()
+    Public Sub AddingAServerStoresItUnlessUnreachableAndRemovingItForgetsIt()
         Dim file As String = Path.Combine(_site.DataFolder, "ServerConnections.xml")
         Dim saved As String = System.IO.File.ReadAllText(file)
         Try
+            Dim unreachable As String = Send(Browser & "$Definer_ArcGIS Server Internet", "EventArg=define&definition=" & Uri.EscapeDataString("http://127.0.0.1:8097/services") & "&user=&password=&domain=")
+            Assert.Contains("._displayConnectionStatus('Error:", unreachable)
+            Assert.DoesNotContain("8097", System.IO.File.ReadAllText(file))
+
             Dim added As String = Send(Browser & "$Definer_ArcGIS Server Internet", "EventArg=define&definition=" & Uri.EscapeDataString("http://127.0.0.1:8096/more/services") & "&user=&password=&domain=")
             Assert.Contains("itemDisplayName=""World""", added)
             Assert.Contains("http://127.0.0.1:8096/more/services", System.IO.File.ReadAllText(file))
