@@ -1057,8 +1057,12 @@ public class ServicesBrowser : CompositeControl
         {
             // Need to ensure that the child controls are built early
             EnsureChildControls();
-            List<ServicesBrowserItem> items = PopulateDataSources(DataSources);
-            LoadInitialBrowserContent(items);
+            // not on a callback: the data sources' resources found by an earlier callback stay in the trees
+            if (!Page.IsCallback)
+            {
+                List<ServicesBrowserItem> items = PopulateDataSources(DataSources);
+                LoadInitialBrowserContent(items);
+            }
         }
         AddDataSourceDefinersAndTypes();
     }
@@ -2075,7 +2079,7 @@ public class ServicesBrowser : CompositeControl
         else
         {
             string[] components = itemValue.Split('/');
-            if (components.Length < 2)
+            if (components.Length < 3)
             {
                 return ServicesBrowserItemType.DataSource;
             }

@@ -39,6 +39,25 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         {
             return (GISResourceItemDefinition)MemberwiseClone();
         }
+
+        /// <summary>
+        /// Reads what ToString writes (how a page's markup keeps the definition).
+        /// </summary>
+        public static GISResourceItemDefinition Parse(string text)
+        {
+            System.Collections.Specialized.NameValueCollection values = System.Web.HttpUtility.ParseQueryString(text ?? string.Empty);
+            return new GISResourceItemDefinition(values["DataSourceType"], values["DataSourceDefinition"], values["Identity"], values["ResourceDefinition"]);
+        }
+
+        /// <summary>
+        /// "DataSourceType=..&amp;DataSourceDefinition=..&amp;Identity=..&amp;ResourceDefinition=.." (values URL-encoded).
+        /// </summary>
+        public override string ToString()
+        {
+            return string.Format("DataSourceType={0}&DataSourceDefinition={1}&Identity={2}&ResourceDefinition={3}",
+                Uri.EscapeDataString(DataSourceType ?? string.Empty), Uri.EscapeDataString(DataSourceDefinition ?? string.Empty),
+                Uri.EscapeDataString(Identity ?? string.Empty), Uri.EscapeDataString(ResourceDefinition ?? string.Empty));
+        }
     }
 
     /// <summary>
@@ -77,10 +96,18 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             get { return _initializationFailure; }
         }
 
+        /// <summary>
+        /// Whether the resource cannot be created; asked before any attempt, it makes the first one.
+        /// </summary>
         [Browsable(false)]
         public bool FailedToInitialize
         {
-            get { return _initializationFailure != null; }
+            get
+            {
+                if (_resource == null && _initializationFailure == null)
+                    InitializeResource();
+                return _initializationFailure != null;
+            }
         }
 
         /// <summary>
@@ -147,13 +174,41 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         public LayerDefinitionCollection LayerDefinitions { get; set; }
 
         /// <summary>
-        /// Makes sure the layer definitions exist and marks them updated for the caller.
+        /// Rebuilds the layer definitions from the layers of the resource (created first when there
+        /// is none): one node per layer, named after it, nested as its group layers are. A layer
+        /// keeps the definition it had at the same place; a new one gets a format of its fields.
+        /// Marks them updated for the caller.
         /// </summary>
         public void UpdateLayerDefinitions()
         {
-            if (LayerDefinitions == null)
-                LayerDefinitions = new LayerDefinitionCollection();
+            InitializeResource();
+            ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.MapResource resource = Resource as ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.MapResource;
+            LayerDefinitionCollection definitions = new LayerDefinitionCollection();
+            if (resource != null)
+                AddLayerDefinitions(definitions.Nodes, resource.Layers, LayerDefinitions == null ? null : LayerDefinitions.Nodes);
+            else if (LayerDefinitions != null)
+                definitions = LayerDefinitions;
+            LayerDefinitions = definitions;
             LayerDefinitions.Updated = true;
+        }
+
+        private static void AddLayerDefinitions(List<TreeNode<LayerDefinition>> nodes, List<ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.LayerInfo> layers, List<TreeNode<LayerDefinition>> previous)
+        {
+            foreach (ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.LayerInfo layer in layers)
+            {
+                TreeNode<LayerDefinition> before = previous == null ? null : previous.Find(n => n.Text == layer.Name);
+                LayerDefinition definition = before == null ? null : before.Data;
+                if (definition == null)
+                {
+                    definition = new LayerDefinition();
+                    definition.LayerFormat.Title = layer.Name;
+                    foreach (string field in layer.Fields)
+                        definition.LayerFormat.Fields.Add(new LayerFormatField { Name = field, Alias = field, Visible = true });
+                }
+                TreeNode<LayerDefinition> node = new TreeNode<LayerDefinition>(layer.Name, definition);
+                AddLayerDefinitions(node.Nodes, layer.Layers, before == null ? null : before.Nodes);
+                nodes.Add(node);
+            }
         }
 
         public override object Clone()
@@ -367,6 +422,55 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
     {
         /// <summary>Set when the definitions were refreshed and not yet shown.</summary>
         public bool Updated { get; set; }
+
+        /// <summary>
+        /// Reads what ToString writes (how a page's markup keeps the definitions).
+        /// </summary>
+        public static LayerDefinitionCollection Parse(string text)
+        {
+            LayerDefinitionCollection definitions = new LayerDefinitionCollection();
+            object[] nodes = new JavaScriptSerializer().DeserializeObject(string.IsNullOrEmpty(text) ? "[]" : text) as object[];
+            ReadNodes(definitions.Nodes, nodes);
+            return definitions;
+        }
+
+        private static void ReadNodes(List<TreeNode<LayerDefinition>> nodes, object[] json)
+        {
+            foreach (Dictionary<string, object> entry in json ?? new object[0])
+            {
+                LayerDefinition definition = null;
+                if (entry["format"] != null)
+                {
+                    definition = new LayerDefinition();
+                    definition.LayerFormat.FromJson(entry["format"] as Dictionary<string, object>);
+                }
+                TreeNode<LayerDefinition> node = new TreeNode<LayerDefinition>(entry["text"] as string, definition);
+                ReadNodes(node.Nodes, entry["nodes"] as object[]);
+                nodes.Add(node);
+            }
+        }
+
+        /// <summary>
+        /// The layers as JSON: [{"text":..,"format":(LayerFormat.ToJson or null),"nodes":[..]}].
+        /// </summary>
+        public override string ToString()
+        {
+            return new JavaScriptSerializer().Serialize(WriteNodes(Nodes));
+        }
+
+        private static List<Dictionary<string, object>> WriteNodes(List<TreeNode<LayerDefinition>> nodes)
+        {
+            List<Dictionary<string, object>> json = new List<Dictionary<string, object>>();
+            foreach (TreeNode<LayerDefinition> node in nodes)
+            {
+                Dictionary<string, object> entry = new Dictionary<string, object>();
+                entry["text"] = node.Text;
+                entry["format"] = node.Data == null ? null : new JavaScriptSerializer().DeserializeObject(node.Data.LayerFormat.ToJson());
+                entry["nodes"] = WriteNodes(node.Nodes);
+                json.Add(entry);
+            }
+            return json;
+        }
     }
 
     /// <summary>
