@@ -3,7 +3,7 @@ using System.Linq;
 using Xunit;
 using Xunit.Abstractions;
 
-// Under Mono the first read of a web control's rendering settings (ControlPropertiesTests) turns ConfigurationManager over
+// Under Mono the first read of a web control's rendering settings (ControlPropertiesTests), or a request's context (GlobalTests), turns ConfigurationManager over
 // to the web configuration, which has no appSettings outside a web server: the classes that read App.config run before it.
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
 [assembly: TestCollectionOrderer("CSharp.Tests.WebControlsLast", "CSharp.Tests")]
@@ -14,7 +14,7 @@ namespace CSharp.Tests
     {
         public IEnumerable<ITestCollection> OrderTestCollections(IEnumerable<ITestCollection> testCollections)
         {
-            return testCollections.OrderBy(c => c.DisplayName.EndsWith(typeof(ControlPropertiesTests).FullName) ? 1 : 0).ToList();
+            return testCollections.OrderBy(c => c.DisplayName.EndsWith(typeof(ControlPropertiesTests).FullName) || c.DisplayName.EndsWith(typeof(GlobalTests).FullName) ? 1 : 0).ToList();
         }
     }
 

@@ -7,7 +7,7 @@ Imports System.Text.RegularExpressions
 ''' The jobs of the wizard's layers step (Modules/Applications/Wizard/SelectLayersStep.aspx), each sent the way the
 ''' page sends it: callbacks of the services browser, the selected services tree, the properties panel, the layer
 ''' format editor and the callback buttons, against the GIS server stand-in's catalogue (stubs/GISServer/Catalog.xml,
-''' the data source of App_Data/ServerConnections.xml). Each test starts a new wizard; loading the step again shows
+''' the data source of App_Data/ServerConnectionInfo.xml). Each test starts a new wizard; loading the step again shows
 ''' what the wizard's model keeps.
 ''' </summary>
 <Collection("Manager site")>
@@ -93,7 +93,7 @@ Public Class SelectLayersStepTests
 
     <Fact>
     Public Sub AddingAServerStoresItUnlessUnreachableAndRemovingItForgetsIt()
-        Dim file As String = Path.Combine(_site.DataFolder, "ServerConnections.xml")
+        Dim file As String = Path.Combine(_site.DataFolder, "ServerConnectionInfo.xml")
         Dim saved As String = System.IO.File.ReadAllText(file)
         Try
             Dim unreachable As String = Send(Browser & "$Definer_ArcGIS Server Internet", "EventArg=define&definition=" & Uri.EscapeDataString("http://127.0.0.1:8097/services") & "&user=&password=&domain=")
