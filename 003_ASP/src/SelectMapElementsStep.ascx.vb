@@ -9,6 +9,7 @@ Imports System.Web.UI
 
 Partial Class Modules_Applications_Wizard_SelectMapElementsStep
     Inherits ApplicationBuilderWizardStepBase
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Protected Overrides Sub CreateChildControls()
         MyBase.CreateChildControls()

@@ -13,6 +13,7 @@ Imports System.Web.Services
 
 Partial Public Class Modules_Applications_Wizard_SelectPagePropertiesStep
     Inherits ApplicationBuilderWizardStepBase
+    Implements System.Web.SessionState.IRequiresSessionState
 
     ''' <summary>
     ''' Creates an empty links Menu on first access, so the link page methods never see Nothing.

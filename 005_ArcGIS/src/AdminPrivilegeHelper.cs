@@ -1,5 +1,5 @@
 using System;
-using System.DirectoryServices;
+using ESRI.ArcGIS.ADF;
 
 /// <summary>
 /// Checks the privileges of the current (impersonated) user on a web server.
@@ -7,18 +7,15 @@ using System.DirectoryServices;
 public static class AdminPrivilegeHelper
 {
     /// <summary>
-    /// Gets whether the current user can read the web server settings (IIS://host/W3SVC) of the host through
-    /// Active Directory Service Interfaces.
+    /// Gets whether the current user can read the web server settings of the host: the metabase that IISHelper
+    /// reads (an unreadable one throws).
     /// </summary>
     public static bool CanUserQueryIISServerViaActiveDirectory(string host)
     {
         try
         {
-            using (DirectoryEntry webService = new DirectoryEntry(string.Format("IIS://{0}/W3SVC", host)))
-            {
-                // binds to the web service and reads its properties; fails when the user may not query them
-                webService.RefreshCache();
-            }
+            string instanceName;
+            IISHelper.GetSiteIdentifier(host, "::", out instanceName);
             return true;
         }
         catch (Exception)

@@ -5,13 +5,12 @@
 <%@ Import Namespace="ESRI.ArcGIS.ADF.Web.Geometry" %>
 <%@ Import Namespace="ESRI.ArcGIS.ADF.Web.Resources" %>
 <%@ Import Namespace="System.Drawing.Drawing2D" %>
-<%@ Import Namespace="ESRI.ArcGIS.ADF.WebServices" %>
 <%@ Import Namespace="ESRI.ArcGIS.ADF.Web.DataSources" %>
 <%@ Import Namespace="System.Text.RegularExpressions" %>
 <%@ Import Namespace="System.Collections.Generic" %>
 <%@ Import Namespace="System.Web.UI" %>
 <%@ Import Namespace="System.Web.UI.WebControls" %>
-<%@ Page Language="VB"  AutoEventWireup="true"  EnableSessionState="true" CodeFile="NewWebSiteStep.aspx.vb" Inherits="Modules_Applications_Wizard_NewWebSiteStep" Theme="SiteBuilder" %>
+<%@ Page Language="C#"  AutoEventWireup="true"  EnableSessionState="true" Inherits="Modules_Applications_Wizard_NewWebSiteStep" Theme="SiteBuilder" %>
 <%@ Import Namespace="System.Globalization"%>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
