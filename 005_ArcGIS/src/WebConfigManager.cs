@@ -949,7 +949,14 @@ public class WebConfigManager : IWebConfigManager
             string portString = string.Format(":{0}:", site.Port);
             string instanceName = String.Empty;
             string siteId = IISHelper.GetSiteIdentifier(site.Host, portString, out instanceName);
-            config = WebConfigurationManager.OpenWebConfiguration(path, siteId, null, site.Host);
+            // the configuration system cannot ask the web server (IISHelper's metabase) for the folder of the path, and
+            // Mono's web configuration of another site is its own: the folder's web.config is opened as a file
+            string physicalPath, status;
+            if (!IISHelper.GetPhysicalPath(IISHelper.GetIISLocation(site.Host, portString, out status) + "/Root" + path, out physicalPath, out status))
+                throw new ApplicationException(status);
+            ExeConfigurationFileMap map = new ExeConfigurationFileMap();
+            map.ExeConfigFilename = System.IO.Path.Combine(physicalPath, "web.config");
+            config = ConfigurationManager.OpenMappedExeConfiguration(map, ConfigurationUserLevel.None);
         }
         catch (System.UnauthorizedAccessException) 
         {
