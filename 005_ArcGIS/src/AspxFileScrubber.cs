@@ -90,6 +90,10 @@ public abstract class AspxFileScrubber
                 //Replace startTagReplacementValue and endTagReplacementValue
                 startTagReplacementValue = @"<esriComment><esriMapElementComment>";
                 endTagReplacementValue = @"</esriMapElementComment></esriComment>";
+                // DeScrubWebFormText writes the marker and the comment's dashes back: only the element is kept
+                tagExpression = tagExpression.Substring(tagExpression.IndexOf(@"MAP_ELEMENT_COMMENT") + @"MAP_ELEMENT_COMMENT".Length);
+                if (tagExpression.EndsWith("--"))
+                    tagExpression = tagExpression.Substring(0, tagExpression.Length - 2);
             }
 
             //Assemble all of the bits and pieces back together.

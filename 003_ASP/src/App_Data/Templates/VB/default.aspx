@@ -9,7 +9,20 @@
     <form id="form1" runat="server">
         <asp:Label ID="PageTitle" runat="server" Text="MapViewer" />
         <esri:MapResourceManager ID="MapResourceManager1" runat="server" />
+        <esri:GeocodeResourceManager ID="GeocodeResourceManager1" runat="server" />
+        <esri:GeoprocessingResourceManager ID="GeoprocessingResourceManager1" runat="server" />
         <esri:Map ID="Map1" runat="server" MapResourceManager="MapResourceManager1" Width="800px" Height="600px" />
+        <%--MAP_ELEMENT_COMMENT<esri:Toolbar ID="Toolbar1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:Toc ID="Toc1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:OverviewMap ID="OverviewMap1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:Navigation ID="Navigation1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:ScaleBar ID="ScaleBar1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:ZoomLevel ID="ZoomLevel1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:MapCopyrightText ID="MapCopyrightText1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:Magnifier ID="Magnifier1" runat="server" />--%>
+        <%--MAP_ELEMENT_COMMENT<esri:MapTips ID="MapTips1" runat="server" />--%>
+        <esri:TaskResults ID="TaskResults1" runat="server" />
+        <esri:TaskManager ID="TaskManager1" runat="server" />
     </form>
 </body>
 </html>
