@@ -33,7 +33,7 @@ Partial Public Class Modules_Applications_Wizard_SelectPagePropertiesStep
         Dim linkGrid As New MenuLinksGrid
         linkGrid.ID = "MenuLinksGrid"
         menuGridPlaceHolder.Controls.Add(linkGrid)
-        linkGrid.MenuItems = WizardState.Current.ApplicationModel.WebPage.WebMapAppLinksMenu.Items
+        linkGrid.MenuItems = MenuItemLinks
     End Sub
 
     'Reference: DataList.ItemDataBound Event

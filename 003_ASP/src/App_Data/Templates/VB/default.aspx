@@ -8,6 +8,7 @@
 <body>
     <form id="form1" runat="server">
         <asp:Label ID="PageTitle" runat="server" Text="MapViewer" />
+        <asp:Menu ID="TitleMenu" runat="server" Orientation="Horizontal" />
         <esri:MapResourceManager ID="MapResourceManager1" runat="server" />
         <esri:GeocodeResourceManager ID="GeocodeResourceManager1" runat="server" />
         <esri:GeoprocessingResourceManager ID="GeoprocessingResourceManager1" runat="server" />
