@@ -439,6 +439,7 @@ public class ADFWebApplication : System.Xml.Serialization.IXmlSerializable, ISer
         LoadWebPageFromPhysicalPath();
         LoadThemesForWebApp();
         LoadPageThemeForWebApp();
+        LoadBrowserTitleForWebApp();
         if (loadIdentityInformation)
         {
             LoadIdentityForWebApp();

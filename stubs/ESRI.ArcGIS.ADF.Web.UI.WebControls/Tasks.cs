@@ -55,7 +55,7 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
     /// <summary>
     /// Configures a task's title (see the top of this file).
     /// </summary>
-    public class TaskConfigurator : WebControl, IWebConfigurator
+    public class TaskConfigurator : WebControl, IWebConfigurator, IWebConfiguratorValidation
     {
         public Control ControlToConfigure { get; set; }
         public ControlCollection AdditionalControls { get; set; }
@@ -84,6 +84,22 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
                     throw new SupportingServiceRequiredException(string.Format("The task needs a service of a {0}.", dependency.ManagerType.Name));
             }
             return true;
+        }
+
+        /// <summary>
+        /// Whether the resources the task depends on are there (see ValidateResources).
+        /// </summary>
+        public bool IsConfigurationValid(out string errorMessage)
+        {
+            try
+            {
+                return ValidateResources(out errorMessage);
+            }
+            catch (SupportingServiceRequiredException ex)
+            {
+                errorMessage = ex.Message;
+                return false;
+            }
         }
 
         protected override void RenderContents(HtmlTextWriter writer)
