@@ -89,22 +89,31 @@ Public Class WebApplicationWizardTests
         Return PageMethod(Wizard & "/IsWebApplicationInValidState", "{""randomNumber"":""1""}")
     End Function
 
-    ''' <summary>Finish with the web site as the wizard page's script holds it (name and path filled in by the general step).</summary>
-    Private Function Finish(name As String) As String
+    ''' <summary>
+    ''' Finish with the web site as the wizard page's script holds it; after the general step's answer
+    ''' ("success::physical folder::template folder") the script has put the name, path, address and folders in.
+    ''' </summary>
+    Private Function Finish(Optional name As String = Nothing, Optional validation As String = Nothing) As String
         Dim website As String = Regex.Match(_wizardPage, "ApplicationBuilderWizard.WebSite = (\{.*\}); ").Groups(1).Value
-        website = website.Replace("""Name"":""""", """Name"":""" & name & """").Replace("""Path"":""""", """Path"":""" & name & """")
-        Dim templateDir As String = Path.Combine(_site.DataFolder, "Templates", "CSharp")
+        Dim templateDir As String = Regex.Match(_wizardPage, "TemplateDirectoryPath = '(.*)'; ").Groups(1).Value.Replace("\\", "\")
+        If validation IsNot Nothing Then
+            Dim parts As Match = Regex.Match(validation, "ValidationOnReturn\('success::(.*)::(.*)'\)")
+            website = Regex.Replace(website, """(Name|Path)"":""""", """$1"":""" & name & """")
+            website = Regex.Replace(website, """InternetHost"":""[^""]*""", """InternetHost"":""localhost""")
+            website = website.Replace("""PhysicalPath"":""""", """PhysicalPath"":""" & parts.Groups(1).Value.Replace("\", "\\") & """")
+            templateDir = parts.Groups(2).Value
+        End If
         Return Send(Wizard, _wizardFields, "btnFinishWizardCallbackButton", "opensite=false&website=" & website & "&templateDir=" & templateDir)
     End Function
 
     Private Function CreateApplication(name As String) As String
         StartWizard()
-        Validate(name)
+        Dim validation As String = Validate(name)
         AddMapServices("0/0", "0/1/1")
         PageMethod(Steps & "SelectMapElementsStep.aspx/ToggleMapElementVisibility", "{""mapElementName"":""Toc"",""isVisible"":true,""randomNumber"":""1""}")
         AddTask("Search Attributes")
         SetTitle("Town Parcels")
-        Return Finish(name)
+        Return Finish(name, validation)
     End Function
 
     Private Function PageOf(name As String) As String
@@ -127,6 +136,7 @@ Public Class WebApplicationWizardTests
             Assert.Matches("<esri:TaskManager ID=""TaskManager1"" runat=""server"">\s*<esri:SearchAttributesTask Title=""Search Attributes"" ID=""SearchAttributesTask1"" runat=""server"" />", page)
             Assert.Contains("<title>Town Parcels</title>", page)
             Assert.Contains("<add key=""LastUpdated""", File.ReadAllText(Path.Combine(_site.AppsFolder, "Harbour", "web.config")))
+            Assert.Contains("<InternetHost>localhost</InternetHost>", File.ReadAllText(Path.Combine(_site.DataFolder, "Sites.xml")))
             Assert.NotNull(_site.SiteID("Harbour"))
             Assert.True(_site.HasVirtualDirectory("Harbour"))
             Assert.True(File.Exists(preview))
@@ -143,7 +153,7 @@ Public Class WebApplicationWizardTests
         StartWizard(id)
         Assert.Contains("value=""Town Parcels"" name=""txtTitle""", _site.Fetch(Steps & "SelectPagePropertiesStep.aspx"))
         SetTitle("Quay Parcels")
-        Dim reply As String = Finish("Quay")
+        Dim reply As String = Finish()
 
         Assert.Contains("ApplicationBuilderWizard.OnSuccessfulPublish();", reply)
         Dim page As String = PageOf("Quay")
