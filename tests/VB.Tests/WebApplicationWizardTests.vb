@@ -195,4 +195,48 @@ Public Class WebApplicationWizardTests
         Assert.Contains("ApplicationBuilderWizard.CancelWizard_OnReturn();", reply)
         Assert.DoesNotContain("Jetty", _site.Fetch(Steps & "NewWebSiteStep.aspx"))
     End Sub
+
+    ''' <summary>What the upload frame's form sends: its fields and the chosen file as multipart/form-data.</summary>
+    Private Function Upload(fileName As String, folder As String) As String
+        Const page As String = Steps & "ImageUpload.aspx"
+        Dim fields As Dictionary(Of String, String) = ManagerSiteFixture.HiddenFields(_site.Fetch(page))
+        fields("btnUpload") = "Upload"
+        fields("directoryPhysicalPath") = folder
+        fields("imagesSubFolder") = "images"
+        Dim boundary As String = "----" & Guid.NewGuid().ToString("N")
+        Dim body As New StringBuilder()
+        For Each field As KeyValuePair(Of String, String) In fields
+            body.AppendFormat("--{0}" & vbCrLf & "Content-Disposition: form-data; name=""{1}""" & vbCrLf & vbCrLf & "{2}" & vbCrLf, boundary, field.Key, field.Value)
+        Next
+        body.AppendFormat("--{0}" & vbCrLf & "Content-Disposition: form-data; name=""uploadImage""; filename=""{1}""" & vbCrLf &
+            "Content-Type: application/octet-stream" & vbCrLf & vbCrLf & "image bytes" & vbCrLf & "--{0}--" & vbCrLf, boundary, fileName)
+        Dim request As HttpWebRequest = CType(WebRequest.Create(_site.BaseUrl & page), HttpWebRequest)
+        request.CookieContainer = _site.Cookies
+        request.Method = "POST"
+        request.ContentType = "multipart/form-data; boundary=" & boundary
+        Dim bytes As Byte() = Encoding.UTF8.GetBytes(body.ToString())
+        Using stream As Stream = request.GetRequestStream()
+            stream.Write(bytes, 0, bytes.Length)
+        End Using
+        Using response As WebResponse = request.GetResponse()
+            Using reader As New StreamReader(response.GetResponseStream())
+                Return reader.ReadToEnd()
+            End Using
+        End Using
+    End Function
+
+    ' The navigation configurator's upload frame stores an image in the images folder of the web application; other
+    ' files are refused.
+    <Fact>
+    Public Sub AnUploadedImageIsStoredAndOtherFilesRefused()
+        Dim folder As String = Path.Combine(_site.AppsFolder, "Uploads")
+        Try
+            Assert.Contains("UploadSuccess('arrow.png');", Upload("arrow.png", folder))
+            Assert.Equal("image bytes", File.ReadAllText(Path.Combine(folder, "images", "arrow.png")))
+            Assert.Contains("UploadFailure('Please enter a valid image file (gif, jpg or png).');", Upload("notes.txt", folder))
+            Assert.False(File.Exists(Path.Combine(folder, "images", "notes.txt")))
+        Finally
+            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
