@@ -13,6 +13,7 @@ Imports System.Web.Services
 
 Partial Public Class Modules_Applications_Wizard_SelectPagePropertiesStep
     Inherits ApplicationBuilderWizardStepBase
+    Implements System.Web.SessionState.IRequiresSessionState
 
     ''' <summary>
     ''' Creates an empty links Menu on first access, so the link page methods never see Nothing.
@@ -32,7 +33,7 @@ Partial Public Class Modules_Applications_Wizard_SelectPagePropertiesStep
         Dim linkGrid As New MenuLinksGrid
         linkGrid.ID = "MenuLinksGrid"
         menuGridPlaceHolder.Controls.Add(linkGrid)
-        linkGrid.MenuItems = WizardState.Current.ApplicationModel.WebPage.WebMapAppLinksMenu.Items
+        linkGrid.MenuItems = MenuItemLinks
     End Sub
 
     'Reference: DataList.ItemDataBound Event
