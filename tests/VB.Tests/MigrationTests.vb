@@ -120,10 +120,9 @@ Public Class MigrationTests
 
     <Fact>
     Public Sub UpgradingAnOlderApplicationBacksItUpAndRebuildsItFromTheTemplate()
-        ' until WebConfigManager opens the application's own web.config, saving the upgraded
-        ' application writes its settings into the manager's web.config: that is put back too
-        Dim managerConfig As String = Path.Combine(_site.Root, "003_ASP", "src", "web.config")
-        Keeping({DataFile("Sites.xml"), DataFile("Metabase.xml"), managerConfig},
+        ' saving the upgraded application writes its own web.config, not the manager's
+        Dim managerConfig As String = File.ReadAllText(Path.Combine(_site.Root, "003_ASP", "src", "web.config"))
+        Keeping({DataFile("Sites.xml"), DataFile("Metabase.xml")},
             Sub()
                 Dim id As String = AddOlderApplication(True)
                 Dim argument As String = "siteID=" & id & "&templateLanguage=C#&isApplyingSecurity=false"
@@ -137,6 +136,7 @@ Public Class MigrationTests
                 Assert.False(Directory.Exists(Path.Combine(_oldApp, "JavaScript")))
                 Assert.Contains("Version=9.3.0.0", File.ReadAllText(Path.Combine(_oldApp, "web.config")))
                 Assert.Contains("ID=""MapResourceManager2""", File.ReadAllText(Path.Combine(_oldApp, "default.aspx")))
+                Assert.Equal(managerConfig, File.ReadAllText(Path.Combine(_site.Root, "003_ASP", "src", "web.config")))
 
                 ' a second upgrade finds the backup made already
                 Dim again As String = _site.Callback(Page, "btnUpgradeSite", argument)
