@@ -87,6 +87,8 @@ http {
     listen 127.0.0.1:$PORT;
     root $SITE;
     location = / { rewrite ^ /Default.aspx last; }
+    # Mono's ScriptManager writes ScriptReference paths with their "~/" unresolved
+    rewrite ^.*/~/(.*)\$ /\$1 last;
     location ~ ^/(bin|obj|App_Data)/ { return 404; }
     location / {
       include /etc/nginx/fastcgi_params;

@@ -21,6 +21,8 @@ using System.Web.Script.Serialization;
 using System.Web.SessionState;
 using System.Web.UI;
 
+[assembly: WebResource(ESRI.ArcGIS.ADF.Web.UI.WebControls.CallbackUtility.ScriptName, "application/x-javascript")]
+
 namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
 {
     /// <summary>
@@ -144,6 +146,16 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
     /// </summary>
     public static class CallbackUtility
     {
+        internal const string ScriptName = "ESRI.ArcGIS.ADF.Web.UI.WebControls.Callbacks.js";
+
+        /// <summary>
+        /// Puts the script that applies callback replies (Callbacks.js) on the control's page.
+        /// </summary>
+        internal static void RegisterScript(Control control)
+        {
+            ScriptManager.RegisterClientScriptResource(control, typeof(CallbackUtility), ScriptName);
+        }
+
         /// <summary>
         /// Splits "a=1&amp;b=2" into a name/value collection. Each pair is split at its first '='; values
         /// are taken as sent (scripts encode '&amp;' themselves, e.g. as "__amp__").
@@ -348,6 +360,12 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             get { return CallbackUtility.IsAsync(Page); }
         }
 
+        protected override void OnPreRender(EventArgs e)
+        {
+            base.OnPreRender(e);
+            CallbackUtility.RegisterScript(this);
+        }
+
         public virtual void RaiseCallbackEvent(string eventArgument)
         {
             _callbackArg = eventArgument;
@@ -415,6 +433,12 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         public bool IsAsync
         {
             get { return CallbackUtility.IsAsync(Page); }
+        }
+
+        protected override void OnPreRender(EventArgs e)
+        {
+            base.OnPreRender(e);
+            CallbackUtility.RegisterScript(this);
         }
 
         public virtual void RaiseCallbackEvent(string eventArgument)

@@ -1,0 +1,133 @@
+Imports System.IO
+Imports OpenQA.Selenium
+Imports OpenQA.Selenium.Chrome
+Imports OpenQA.Selenium.Support.UI
+
+''' <summary>
+''' The jobs as a user does them in a browser (Debian's headless Chromium and chromedriver) on the
+''' started site of ManagerSiteFixture: the home page, Manage Web Applications, the wizard, Settings.
+''' </summary>
+<Collection("Manager site")>
+Public Class BrowserTests
+    Implements IDisposable
+
+    Private ReadOnly _site As ManagerSiteFixture
+    Private ReadOnly _profile As String = Path.Combine(Path.GetTempPath(), "chromium-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _driver As ChromeDriver
+    Private ReadOnly _wait As WebDriverWait
+
+    Public Sub New(site As ManagerSiteFixture)
+        _site = site
+        Directory.CreateDirectory(_profile)
+        Dim options As New ChromeOptions()
+        options.BinaryLocation = "/usr/bin/chromium"
+        options.AddArguments("--headless", "--no-sandbox", "--disable-gpu", "--disable-quic", "--no-first-run",
+                             "--disable-background-networking", "--disable-component-update", "--disable-sync",
+                             "--user-data-dir=" & _profile)
+        Dim service As ChromeDriverService = ChromeDriverService.CreateDefaultService("/usr/bin", "chromedriver")
+        service.HideCommandPromptWindow = True
+        _driver = New ChromeDriver(service, options, TimeSpan.FromMinutes(3))
+        _wait = New WebDriverWait(_driver, TimeSpan.FromSeconds(120))
+        SignIn()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _driver.Quit()
+        Directory.Delete(_profile, True)
+    End Sub
+
+    Private Sub SignIn()
+        _driver.Navigate().GoToUrl(_site.BaseUrl & "/Login.aspx")
+        Dim user As String() = File.ReadAllLines(Path.Combine(_site.DataFolder, "users.txt"))(0).Split(":"c)
+        Dim name As IWebElement = _driver.FindElement(By.Id("Login1_UserName"))
+        name.Clear()
+        name.SendKeys(user(0))
+        _driver.FindElement(By.Id("Login1_Password")).SendKeys(user(1))
+        _driver.FindElement(By.Id("Login1_LoginButton")).Click()
+        _wait.Until(Function(d) d.FindElements(By.Id("ContentFrame")).Count > 0)
+    End Sub
+
+    ''' <summary>Opens a menu item of the Web Applications module in the home page's frame and switches to it.</summary>
+    Private Sub OpenMenuItem(itemId As String, elementOnPage As String)
+        _driver.SwitchTo().DefaultContent()
+        Dim item As IWebElement = _driver.FindElement(By.Id("MenuItem_Applications_" & itemId))
+        If Not item.Displayed Then _driver.FindElement(By.Id("AccordionHeader_Applications")).Click()
+        item.Click()
+        _wait.Until(Function(d)
+                        d.SwitchTo().DefaultContent()
+                        d.SwitchTo().Frame("ContentFrame")
+                        Return d.FindElements(By.Id(elementOnPage)).Count > 0
+                    End Function)
+    End Sub
+
+    ''' <summary>Pages through the list of web applications until the application's row shows.</summary>
+    Private Function ShowApplication(name As String) As String
+        Dim id As String = _site.SiteID(name)
+        For pageNumber As Integer = 1 To 3
+            If _wait.Until(Function(d) d.FindElement(By.Id("SitesListingPanel")).Text.Contains(" of ")) AndAlso
+               _driver.FindElements(By.Id("SiteManager_Label_" & id)).Count > 0 Then Exit For
+            _driver.FindElement(By.XPath("//a[contains(@onclick,'SiteManager.GoToPage(" & pageNumber & ")')]")).Click()
+        Next
+        Return id
+    End Function
+
+    <Fact>
+    Public Sub HomeOpensManageWebApplicationsFromTheMenuAndTheHelp()
+        OpenMenuItem("ManageWebApplications", "SitesListingPanel")
+        _wait.Until(Function(d) d.FindElement(By.Id("SitesListingPanel")).Text.Contains("App01"))
+
+        _driver.SwitchTo().DefaultContent()
+        _driver.FindElement(By.Id("ShowHelpLink")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("HelpTopicsPanel")).Displayed)
+        _driver.FindElement(By.LinkText("Manage Web Applications")).Click()
+        _wait.Until(Function(d) d.WindowHandles.Count = 2)
+        _driver.SwitchTo().Window(_driver.WindowHandles(1))
+        _wait.Until(Function(d) d.FindElement(By.TagName("body")).Text.Length > 0)
+
+        Assert.EndsWith("/Help/manage_web_applications.htm", _driver.Url)
+        Assert.Contains("Manage Web Applications", _driver.Title)
+    End Sub
+
+    <Fact>
+    Public Sub ManageDeletesAndRenamesAnApplication()
+        OpenMenuItem("ManageWebApplications", "SitesListingPanel")
+        Dim deleted As String = ShowApplication("App11")
+        _driver.FindElement(By.Id(deleted & "_DeleteBtn")).Click()
+        _driver.SwitchTo().Alert().Accept()
+        _wait.Until(Function(d) d.FindElements(By.Id("SiteManager_Label_" & deleted)).Count = 0)
+
+        Dim renamed As String = ShowApplication("App12")
+        _driver.FindElement(By.Id("SiteManager_ToggleImage_" & renamed)).Click()
+        _driver.FindElement(By.Id("SiteManager_RenameButton_" & renamed)).Click()
+        Dim box As IWebElement = _driver.FindElement(By.Id("SiteManager_TextBox_" & renamed))
+        box.Clear()
+        box.SendKeys("Lakes")
+        _driver.FindElement(By.Id("SiteManager_UpdateButton_" & renamed)).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("SiteManager_Label_" & renamed)).Text = "Lakes")
+
+        Assert.Null(_site.SiteID("App11"))
+        Assert.False(Directory.Exists(Path.Combine(_site.AppsFolder, "App11")))
+        Assert.Equal(renamed, _site.SiteID("Lakes"))
+        Assert.True(Directory.Exists(Path.Combine(_site.AppsFolder, "Lakes")))
+        Assert.EndsWith("/Lakes/Default.aspx", _driver.FindElement(By.Id("SiteManager_Link_" & renamed)).Text)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsAreChanged()
+        OpenMenuItem("Settings", "txtPortNum")
+        Dim port As IWebElement = _driver.FindElement(By.Id("txtPortNum"))
+        port.Clear()
+        port.SendKeys("8086")
+        Dim internetHost As IWebElement = _driver.FindElement(By.Id("txtInternetHostName"))
+        internetHost.Clear()
+        internetHost.SendKeys("gis.example.com")
+        _driver.FindElement(By.Id("btnOK")).Click()
+        _wait.Until(Function(d) File.ReadAllText(Path.Combine(_site.DataFolder, "ApplicationBuilder.xml")).Contains("gis.example.com"))
+
+        _driver.SwitchTo().DefaultContent()
+        _driver.Navigate().Refresh()
+        OpenMenuItem("Settings", "txtPortNum")
+        Assert.Equal("8086", _driver.FindElement(By.Id("txtPortNum")).GetAttribute("value"))
+        Assert.Equal("gis.example.com", _driver.FindElement(By.Id("txtInternetHostName")).GetAttribute("value"))
+    End Sub
+End Class
