@@ -13,3 +13,25 @@ function processCallbackResult(response, context) {
         }
     }
 }
+
+// TreeViewPlus (TreeViewPlus.cs renders it): a click on a node's text selects it or, by its click behaviour,
+// opens or closes it; a click on its image opens or closes it. The tree's callback (data-callback) tells
+// the server, whose reply comes to processCallbackResult.
+document.addEventListener('click', function(e) {
+    var target = e.target, node = target.parentNode;
+    if (!node || node.tagName != 'LI' || !node.hasAttribute('data-click') || (target.tagName != 'SPAN' && target.tagName != 'IMG')) return;
+    var tree = node.parentNode;
+    while (tree && !(tree.getAttribute && tree.getAttribute('data-callback'))) tree = tree.parentNode;
+    if (!tree) return;
+    var children = node.getElementsByTagName('ul')[0], eventArg = 'nodeClicked';
+    if (target.tagName == 'IMG' || node.getAttribute('data-click') == 'ExpandCollapse') {
+        if (!children) return;
+        children.style.display = children.style.display == 'none' ? '' : 'none';
+        eventArg = target.tagName == 'IMG' ? (children.style.display == 'none' ? 'nodeCollapsed' : 'nodeExpanded') : eventArg;
+    } else if (node.getAttribute('data-click') != 'NoClick') {
+        var selected = tree.querySelectorAll('li.selected');
+        for (var i = 0; i < selected.length; i++) selected[i].className = '';
+        node.className = 'selected';
+    }
+    new Function('argument', 'var context=null;' + tree.getAttribute('data-callback'))('EventArg=' + eventArg + '&NodeID=' + node.id);
+}, false);

@@ -364,6 +364,15 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             writer.Write(RenderNodes());
         }
 
+        /// <summary>
+        /// The tree's callback statement, which the client script (Callbacks.js) runs for node clicks.
+        /// </summary>
+        protected override void AddAttributesToRender(HtmlTextWriter writer)
+        {
+            base.AddAttributesToRender(writer);
+            writer.AddAttribute("data-callback", CallbackFunctionString);
+        }
+
         internal string RenderNodes()
         {
             StringWriter html = new StringWriter();
