@@ -1,5 +1,6 @@
 // Stand-in for the ADF web controls library's client script (not served by any registry): applies the
-// replies of the controls' callbacks (format at the top of Callbacks.cs).
+// replies of the controls' callbacks (format at the top of Callbacks.cs); a function given as the callback's
+// context runs after them.
 function processCallbackResult(response, context) {
     var results = response ? JSON.parse(response) : [];
     for (var i = 0; i < results.length; i++) {
@@ -12,6 +13,14 @@ function processCallbackResult(response, context) {
             case 'invoke': window[result.params[0]].apply(window, result.params.slice(1)); break;
         }
     }
+    if (typeof context == 'function') context();
+}
+
+// Loads a script by its url (Converter.ToCallbackResults sends "invoke loadScript").
+function loadScript(url) {
+    var script = document.createElement('script');
+    script.src = url;
+    document.getElementsByTagName('head')[0].appendChild(script);
 }
 
 // TreeViewPlus (TreeViewPlus.cs renders it): a click on a node's text selects it or, by its click behaviour,
@@ -35,3 +44,34 @@ document.addEventListener('click', function(e) {
     }
     new Function('argument', 'var context=null;' + tree.getAttribute('data-callback'))('EventArg=' + eventArg + '&NodeID=' + node.id);
 }, false);
+
+// ColorPicker (MapControls.cs renders its text box "<id>_value"): a client component with the colour as its
+// value (get_color, set_color) that raises colorChanged when the user changes it.
+function ColorPicker_create(id) {
+    if (!ColorPicker_create.type) {
+        Type.registerNamespace('ESRI.ADF.Web.UI.WebControls');
+        var type = ESRI.ADF.Web.UI.WebControls.ColorPicker = function(element) {
+            type.initializeBase(this, [element]);
+        };
+        type.prototype = {
+            _box: function() { return $get(this.get_id() + '_value'); },
+            get_color: function() { return this._box().value; },
+            set_color: function(value) {
+                this._box().value = value;
+                this._box().style.backgroundColor = /^#[0-9a-f]{8}$/i.test(value) ? '#' + value.substring(3) : value;
+            },
+            add_colorChanged: function(handler) { this.get_events().addHandler('colorChanged', handler); },
+            initialize: function() {
+                type.callBaseMethod(this, 'initialize');
+                $addHandler(this._box(), 'change', Function.createDelegate(this, function() {
+                    this.set_color(this.get_color());
+                    var handler = this.get_events().getHandler('colorChanged');
+                    if (handler) handler(this, Sys.EventArgs.Empty);
+                }));
+            }
+        };
+        type.registerClass('ESRI.ADF.Web.UI.WebControls.ColorPicker', Sys.UI.Control);
+        ColorPicker_create.type = type;
+    }
+    $create(ColorPicker_create.type, null, null, null, $get(id));
+}

@@ -485,6 +485,15 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             set { ViewState["ShowColorNames"] = value; }
         }
 
+        /// <summary>
+        /// Makes the client component (Callbacks.js) that the configurators find by the control's client id.
+        /// </summary>
+        protected override void OnPreRender(EventArgs e)
+        {
+            base.OnPreRender(e);
+            ScriptManager.RegisterStartupScript(this, typeof(ColorPicker), ClientID, "ColorPicker_create('" + ClientID + "');", true);
+        }
+
         protected override void RenderContents(HtmlTextWriter writer)
         {
             string color = ColorTranslator.ToHtml(ChosenColor);
