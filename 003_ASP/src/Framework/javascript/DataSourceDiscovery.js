@@ -12,6 +12,9 @@ function showDataSourceDiscoveryModalDialog() {
     if (browser && !browser._discoveryHooked) {
         browser._discoveryHooked = true;
         browser.add_resourcePickCancelled(hideDataSourceDiscoveryModalDialog);
+        // a service picked with a double click closes the dialog (the server closes it when
+        // AutoCloseBrowserOnDoubleClick is off)
+        browser.add_resourcePicked(function(sender, args) { if (args.doubleClick) hideDataSourceDiscoveryModalDialog(); });
     }
     $find(ModalExtenderID).show();
 }

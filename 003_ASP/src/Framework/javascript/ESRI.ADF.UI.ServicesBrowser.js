@@ -2,7 +2,7 @@
 // like a file dialog (contents list, address bar, back/forward/up/home/refresh, details pane), adds and
 // removes servers, and picks a service with Add (okClicked). Its callbacks carry EventArg, itemValue, itemType,
 // itemDisplayName, contentsDivId and generatePreview; the replies call the _methods below. Picking and
-// cancelling raise resourcePicked and resourcePickCancelled.
+// cancelling raise resourcePicked (with doubleClick) and resourcePickCancelled.
 Type.registerNamespace('ESRI.ADF.UI');
 
 ESRI.ADF.UI.ServicesBrowser = function(element) {
@@ -43,7 +43,11 @@ ESRI.ADF.UI.ServicesBrowser.prototype = {
             element.style.cursor = 'pointer';
             $addHandler(element, 'click', Function.createDelegate(this, function(e) { e.preventDefault(); if (!element.disabled) handler.call(this); }));
         });
-        on('okButton', function() { if (this._selected && this._selected.selectable) this._send('okClicked', this._selected); });
+        on('okButton', function() {
+            if (!this._selected || !this._selected.selectable) return;
+            this._pickedByDoubleClick = false;
+            this._send('okClicked', this._selected);
+        });
         on('cancelButton', function() { this._send('cancelClicked', this._current); });
         on('backNav', function() { this._goHistory(-1); });
         on('forwardNav', function() { this._goHistory(1); });
@@ -61,7 +65,7 @@ ESRI.ADF.UI.ServicesBrowser.prototype = {
             this._get('showHidePreview').innerHTML = this._previewShown ? this._hideDetailsMsg : this._showDetailsMsg;
             if (this._previewShown && this._selected) this._send('generatePreview', this._selected);
         });
-        on('addressBar', function() {
+        on('AddressBarPlaceholder', function() {
             var tree = this._get('explorerTreePanel');
             tree.style.display = tree.style.display == 'none' ? '' : 'none';
         });
@@ -101,6 +105,7 @@ ESRI.ADF.UI.ServicesBrowser.prototype = {
         var item = this._itemOf(div);
         if (item.selectable) {
             this._selected = item;
+            this._pickedByDoubleClick = true;
             this._send('okClicked', item);
         } else {
             this._send('browserItemDblClick', item);
@@ -147,7 +152,7 @@ ESRI.ADF.UI.ServicesBrowser.prototype = {
 
     _updateAddressBar: function(disableButtons, html) {
         this._hideProgressBar();
-        this._get('addressBar').innerHTML = html;
+        this._get('AddressBarPlaceholder').innerHTML = html;
         this._get('explorerTreePanel').style.display = 'none';
         this._setEnabled('upNav', this._current.type != 'Root');
         if (disableButtons) this._setEnabled('removeServerButton', false);
@@ -190,10 +195,11 @@ ESRI.ADF.UI.ServicesBrowser.prototype = {
         this._get('AddDataSourcePanel').style.display = 'none';
     },
 
+    // The event's argument tells whether the service was picked with a double click.
     _raiseResourcePickedOnClient: function() {
         this._hideProgressBar();
         var handler = this.get_events().getHandler('resourcePicked');
-        if (handler) handler(this, Sys.EventArgs.Empty);
+        if (handler) handler(this, { doubleClick: !!this._pickedByDoubleClick });
     },
 
     _raiseResourcePickCancelledOnClient: function() {

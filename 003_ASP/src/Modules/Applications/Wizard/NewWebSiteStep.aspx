@@ -139,7 +139,7 @@
                                    <asp:Literal ID="lblTemplateLanguage" runat="server" 
                           Text="<%$ Resources:ManagerResources, TemplatePrompt %>"></asp:Literal>
                                     </td>
-                                    <td colspan="2">
+                                    <td colspan="2" id="templatesRow">
                                         <asp:DropDownList ID="lstAvailableTemplates" 
                                         runat="server"></asp:DropDownList></td>
                                     </tr>

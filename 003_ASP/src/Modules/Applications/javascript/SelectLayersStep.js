@@ -72,7 +72,7 @@ var MapResourcesUIManager = {
     }
 };
 
-Sys.Application.add_init(function() { MapResourcesUIManager._showPanel(null); });
+window.addEventListener('load', function() { MapResourcesUIManager._showPanel(null); });
 
 function showHideNoLayersSelectedMessage(hasLayers) {
     $get('NoLayersSelectedMsg').style.display = hasLayers ? 'none' : '';
