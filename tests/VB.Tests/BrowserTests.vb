@@ -1,6 +1,7 @@
 Imports System.IO
 Imports OpenQA.Selenium
 Imports OpenQA.Selenium.Chrome
+Imports OpenQA.Selenium.Interactions
 Imports OpenQA.Selenium.Support.UI
 
 ''' <summary>
@@ -110,6 +111,47 @@ Public Class BrowserTests
         Assert.Equal(renamed, _site.SiteID("Lakes"))
         Assert.True(Directory.Exists(Path.Combine(_site.AppsFolder, "Lakes")))
         Assert.EndsWith("/Lakes/Default.aspx", _driver.FindElement(By.Id("SiteManager_Link_" & renamed)).Text)
+    End Sub
+
+    ''' <summary>Switches to the wizard step shown in the wizard's frame once it has the element.</summary>
+    Private Sub WaitForStep(stepPage As String, elementOnStep As String)
+        _wait.Until(Function(d)
+                        d.SwitchTo().DefaultContent()
+                        d.SwitchTo().Frame("ContentFrame")
+                        If d.FindElements(By.TagName("iframe")).Count = 0 Then Return False
+                        d.SwitchTo().Frame(0)
+                        Return d.Url.Contains(stepPage) AndAlso d.FindElements(By.Id(elementOnStep)).Count > 0
+                    End Function)
+    End Sub
+
+    <Fact>
+    Public Sub WizardCreatesAnApplicationThroughItsSteps()
+        OpenMenuItem("WebApplicationWizard", "TabsPanel")
+        WaitForStep("NewWebSiteStep", "txtSiteName")
+        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Parks")
+        _driver.FindElement(By.Id("btnNext")).Click()
+
+        WaitForStep("SelectLayersStep", "lstPrimaryMapResources")
+        _driver.FindElement(By.Id("LinkButton1")).Click()
+        Dim server As IWebElement = _wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=DataSource]")))
+        Call New Actions(_driver).DoubleClick(server).Perform()
+        Dim service As IWebElement = _wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource]")))
+        Call New Actions(_driver).DoubleClick(service).Perform()
+        _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 2)
+
+        For Each stepPage As String In {"SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep", "LocalServersStep", "SummaryStep"}
+            _driver.FindElement(By.Id("btnNext")).Click()
+            WaitForStep(stepPage, "btnFinish")
+        Next
+        _driver.FindElement(By.Id("btnFinish")).Click()
+        _wait.Until(Function(d)
+                        d.SwitchTo().DefaultContent()
+                        d.SwitchTo().Frame("ContentFrame")
+                        Return d.FindElements(By.Id("SitesListingPanel")).Count > 0 AndAlso d.FindElement(By.Id("SitesListingPanel")).Text.Contains("Parks")
+                    End Function)
+
+        Assert.NotNull(_site.SiteID("Parks"))
+        Assert.True(File.Exists(Path.Combine(_site.AppsFolder, "Parks", "web.config")))
     End Sub
 
     <Fact>
