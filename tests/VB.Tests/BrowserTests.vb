@@ -23,7 +23,7 @@ Public Class BrowserTests
         Dim options As New ChromeOptions()
         options.BinaryLocation = "/usr/bin/chromium"
         options.AddArguments("--headless", "--no-sandbox", "--disable-gpu", "--disable-quic", "--no-first-run",
-                             "--disable-background-networking", "--disable-component-update", "--disable-sync",
+                             "--disable-background-networking", "--disable-component-update", "--disable-sync", "--window-size=1280,1024",
                              "--user-data-dir=" & _profile)
         Dim service As ChromeDriverService = ChromeDriverService.CreateDefaultService("/usr/bin", "chromedriver")
         service.HideCommandPromptWindow = True
@@ -120,8 +120,15 @@ Public Class BrowserTests
                         d.SwitchTo().Frame("ContentFrame")
                         If d.FindElements(By.TagName("iframe")).Count = 0 Then Return False
                         d.SwitchTo().Frame(0)
-                        Return d.Url.Contains(stepPage) AndAlso d.FindElements(By.Id(elementOnStep)).Count > 0
+                        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return location.pathname")).Contains(stepPage) AndAlso
+                               d.FindElements(By.Id(elementOnStep)).Count > 0
                     End Function)
+    End Sub
+
+    ''' <summary>A double click on an element of a wizard step, which the small frames show only in part.</summary>
+    Private Sub DoubleClick(element As IWebElement)
+        CType(_driver, IJavaScriptExecutor).ExecuteScript("arguments[0].scrollIntoView()", element)
+        Call New Actions(_driver).DoubleClick(element).Perform()
     End Sub
 
     <Fact>
@@ -129,14 +136,18 @@ Public Class BrowserTests
         OpenMenuItem("WebApplicationWizard", "TabsPanel")
         WaitForStep("NewWebSiteStep", "txtSiteName")
         _driver.FindElement(By.Id("txtSiteName")).SendKeys("Parks")
+        ' the web site of the web server stand-in (the settings' default port may have been changed)
+        Dim port As IWebElement = _driver.FindElement(By.Id("txtPortNum"))
+        port.Clear()
+        port.SendKeys("8080")
         _driver.FindElement(By.Id("btnNext")).Click()
 
         WaitForStep("SelectLayersStep", "lstPrimaryMapResources")
         _driver.FindElement(By.Id("LinkButton1")).Click()
         Dim server As IWebElement = _wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=DataSource]")))
-        Call New Actions(_driver).DoubleClick(server).Perform()
+        DoubleClick(server)
         Dim service As IWebElement = _wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource]")))
-        Call New Actions(_driver).DoubleClick(service).Perform()
+        DoubleClick(service)
         _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 2)
 
         For Each stepPage As String In {"SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep", "LocalServersStep", "SummaryStep"}
@@ -157,6 +168,9 @@ Public Class BrowserTests
     <Fact>
     Public Sub SettingsAreChanged()
         OpenMenuItem("Settings", "txtPortNum")
+        Dim host As IWebElement = _driver.FindElement(By.Id("txtHostName"))
+        host.Clear()
+        host.SendKeys("localhost")
         Dim port As IWebElement = _driver.FindElement(By.Id("txtPortNum"))
         port.Clear()
         port.SendKeys("8086")
