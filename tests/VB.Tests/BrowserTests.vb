@@ -158,7 +158,7 @@ Public Class BrowserTests
         _wait.Until(Function(d)
                         d.SwitchTo().DefaultContent()
                         d.SwitchTo().Frame("ContentFrame")
-                        Return d.FindElements(By.Id("SitesListingPanel")).Count > 0 AndAlso d.FindElement(By.Id("SitesListingPanel")).Text.Contains("Parks")
+                        Return d.FindElements(By.Id("SitesListingPanel")).Count > 0 AndAlso d.FindElement(By.Id("SitesListingPanel")).Text.Contains(" of ")
                     End Function)
 
         Assert.NotNull(_site.SiteID("Parks"))
