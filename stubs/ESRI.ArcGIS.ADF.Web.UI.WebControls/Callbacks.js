@@ -1,7 +1,12 @@
 // Stand-in for the ADF web controls library's client script (not served by any registry): applies the
 // replies of the controls' callbacks (format at the top of Callbacks.cs); a function given as the callback's
-// context runs after them.
+// context runs after them. They are applied after the page's callback handler has returned: a callback that
+// a reply starts at once would otherwise make that handler apply the same reply again.
 function processCallbackResult(response, context) {
+    window.setTimeout(function() { applyCallbackResult(response, context); }, 0);
+}
+
+function applyCallbackResult(response, context) {
     var results = response ? JSON.parse(response) : [];
     for (var i = 0; i < results.length; i++) {
         var result = results[i], element = result.controlID ? document.getElementById(result.controlID) : null;
