@@ -29,7 +29,13 @@ Public Class BrowserTests
         service.HideCommandPromptWindow = True
         _driver = New ChromeDriver(service, options, TimeSpan.FromMinutes(3))
         _wait = New WebDriverWait(_driver, TimeSpan.FromSeconds(120))
-        SignIn()
+        Try
+            SignIn()
+        Catch
+            ' xunit disposes no test class whose constructor failed
+            Dispose()
+            Throw
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
