@@ -279,7 +279,8 @@ var SiteManager = {
     // The context menu of a row, at the mouse; its links act on that row's application.
     ShowContextMenu: function(e) {
         for (var element = e.target || e.srcElement; element && element.id !== undefined; element = element.parentNode) {
-            var match = /SiteRow_(.+)$/.exec(element.id || '');
+            // the row ids end in the repeater item index: ..._SiteRow_<site id>_<index>
+            var match = /SiteRow_(.+?)(_\d+)?$/.exec(element.id || "");
             if (match) { SiteManager._contextSiteID = match[1]; break; }
         }
         var menu = $get('ApplicationsContextMenu');
