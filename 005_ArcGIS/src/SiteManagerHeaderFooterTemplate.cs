@@ -506,7 +506,7 @@ public class ADFWebApplication : System.Xml.Serialization.IXmlSerializable, ISer
             baseFolder += "\\" ;
         }
 
-        string themesFolder = String.Format("{0}App_themes", baseFolder);
+        string themesFolder = String.Format("{0}App_Themes", baseFolder);
         if (System.IO.Directory.Exists(themesFolder))
         {
             System.IO.DirectoryInfo themesFolderInfo = new System.IO.DirectoryInfo(themesFolder);

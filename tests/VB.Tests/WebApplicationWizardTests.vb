@@ -151,7 +151,10 @@ Public Class WebApplicationWizardTests
         Dim id As String = _site.SiteID("Quay")
 
         StartWizard(id)
-        Assert.Contains("value=""Town Parcels"" name=""txtTitle""", _site.Fetch(Steps & "SelectPagePropertiesStep.aspx"))
+        Dim properties As String = _site.Fetch(Steps & "SelectPagePropertiesStep.aspx")
+        Assert.Contains("value=""Town Parcels"" name=""txtTitle""", properties)
+        Assert.Contains("SetWebSiteTheme(&#39;Blue_Bridge&#39;, this);", properties)
+        Assert.Contains("SetThemeBackgroundImage(", properties)
         SetTitle("Quay Parcels")
         Dim reply As String = Finish()
 
