@@ -7,7 +7,6 @@ Type.registerNamespace('ESRI.ADF.UI');
 ESRI.ADF.UI.ImageFileBrowser = function(element) {
     ESRI.ADF.UI.ImageFileBrowser.initializeBase(this, [element]);
     this._fileName = null;
-    this._uploadFrameLoads = 0;
 };
 
 ESRI.ADF.UI.ImageFileBrowser.prototype = {
@@ -40,14 +39,13 @@ ESRI.ADF.UI.ImageFileBrowser.prototype = {
         this.get_element().style.display = 'none';
     },
 
-    // The upload page posts the file to the folder named in its hidden fields; each load after the first
-    // follows an upload, and the list is read again.
+    // The upload page posts the file to the folder named in its hidden fields; after an upload it calls
+    // UploadSuccess or UploadFailure (its head script), which reach _onUploadSuccess and _onUploadFailure.
     _onUploadFrameLoad: function() {
         var doc = $get(this._iframeID).contentWindow.document;
         var folder = doc.getElementById('directoryPhysicalPath'), subFolder = doc.getElementById('imagesSubFolder');
         if (folder) folder.value = this._directoryPath;
         if (subFolder) subFolder.value = this._imagesSubFolder;
-        if (this._uploadFrameLoads++ > 0) this._onUploadSuccess(this._fileName || '');
     },
 
     _arguments: function(eventArg, fileName) {
