@@ -39,14 +39,23 @@ public static class Services
             HttpListenerContext context = listener.GetContext();
             try
             {
-                Answer(context, catalogPath);
+                try
+                {
+                    Answer(context, catalogPath);
+                }
+                catch (Exception ex)
+                {
+                    log(context.Request.Url + ": " + ex.Message);
+                    context.Response.StatusCode = 500;
+                }
+                context.Response.Close();
             }
             catch (Exception ex)
             {
+                // the client went away while the answer was written: the server goes on with the next request
                 log(context.Request.Url + ": " + ex.Message);
-                context.Response.StatusCode = 500;
+                context.Response.Abort();
             }
-            context.Response.Close();
         }
     }
 
