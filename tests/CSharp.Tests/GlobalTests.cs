@@ -18,15 +18,21 @@ namespace CSharp.Tests
             SessionStateUtility.AddHttpSessionStateToContext(context, new HttpSessionStateContainer("session", new SessionStateItemCollection(),
                 new HttpStaticObjectsCollection(), 20, true, HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
             HttpContext.Current = context;
-            WizardState.Current.TempSettings["MapTitle"] = "Parcels";
+            try
+            {
+                WizardState.Current.TempSettings["MapTitle"] = "Parcels";
 
-            // the runtime hands the ending session to the application through its context
-            ASP.global_asax application = new ASP.global_asax();
-            typeof(HttpApplication).GetFields(BindingFlags.NonPublic | BindingFlags.Instance).First(f => f.FieldType == typeof(HttpContext)).SetValue(application, context);
-            typeof(ASP.global_asax).GetMethod("Session_End", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(application, new object[] { application, System.EventArgs.Empty });
+                // the runtime hands the ending session to the application through its context
+                ASP.global_asax application = new ASP.global_asax();
+                typeof(HttpApplication).GetFields(BindingFlags.NonPublic | BindingFlags.Instance).First(f => f.FieldType == typeof(HttpContext)).SetValue(application, context);
+                typeof(ASP.global_asax).GetMethod("Session_End", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(application, new object[] { application, System.EventArgs.Empty });
 
-            Assert.Empty(WizardState.Current.TempSettings);
-            HttpContext.Current = null;
+                Assert.Empty(WizardState.Current.TempSettings);
+            }
+            finally
+            {
+                HttpContext.Current = null;
+            }
         }
     }
 }

@@ -39,3 +39,16 @@ function CheckForDataSourcesChanged(doc) {
         browser.reset();
     }
 }
+
+// A message in the browser's status line (a service that could not be added) or its message line.
+function _setBrowserMessage(name, text) {
+    var browser = $find(ServicesBrowserID), label = browser ? browser._get(name) : null;
+    if (!label) return;
+    label.innerHTML = '';
+    label.appendChild(document.createTextNode(text));
+}
+
+function showServiceAddFailedMessage(message) {
+    _setBrowserMessage('lblMessage', '');
+    _setBrowserMessage('statusLabel', message);
+}

@@ -113,7 +113,9 @@ ESRI.ADF.UI.ServicesBrowser.prototype = {
     },
 
     _onResourceNodeDoubleClick: function() {
-        if (this._selected && this._selected.selectable) this._send('okClicked', this._selected);
+        if (!this._selected || !this._selected.selectable) return;
+        this._pickedByDoubleClick = true;
+        this._send('okClicked', this._selected);
     },
 
     _setEnabled: function(name, enabled) {

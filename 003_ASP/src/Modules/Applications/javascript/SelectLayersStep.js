@@ -79,22 +79,10 @@ function showHideNoLayersSelectedMessage(hasLayers) {
     $get('SelectedServicesSection').style.display = hasLayers ? '' : 'none';
 }
 
-function _setBrowserMessage(name, text) {
-    var browser = $find(ServicesBrowserID), label = browser ? browser._get(name) : null;
-    if (!label) return;
-    label.innerHTML = '';
-    label.appendChild(document.createTextNode(text));
-}
-
 function showServiceAddedMessage(message) {
     _setBrowserMessage('statusLabel', '');
     _setBrowserMessage('lblMessage', message);
     NotifyWizardOfDataSourceChange();
-}
-
-function showServiceAddFailedMessage(message) {
-    _setBrowserMessage('lblMessage', '');
-    _setBrowserMessage('statusLabel', message);
 }
 
 // The primary map service list follows the services added, removed and renamed.

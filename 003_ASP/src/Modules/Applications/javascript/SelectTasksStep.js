@@ -128,11 +128,6 @@ function HideTaskConfigurator() {
     _hidePopup('TaskPanelPopupExtender');
 }
 
-function showServiceAddFailedMessage(message) {
-    var browser = $find(ServicesBrowserID);
-    if (browser) browser._displayConnectionStatus(message);
-}
-
 // The service the task needs was picked: the configurator opens when it could be set up.
 function OnServicePicked(initialized, message) {
     hideDataSourceDiscoveryModalDialog();
