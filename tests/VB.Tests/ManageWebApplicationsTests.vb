@@ -109,14 +109,15 @@ Public Class ManagerSiteFixture
         Return Send(path, body.ToString())
     End Function
 
-    Private Function Send(path As String, body As String) As String
+    ''' <summary>A GET (no body) or a POST of the body, a form unless another content type is named.</summary>
+    Public Function Send(path As String, body As String, Optional contentType As String = "application/x-www-form-urlencoded") As String
         Dim request As HttpWebRequest = CType(WebRequest.Create(BaseUrl & path), HttpWebRequest)
         request.CookieContainer = Cookies
         request.Timeout = 180000
         request.ReadWriteTimeout = 180000
         If body IsNot Nothing Then
             request.Method = "POST"
-            request.ContentType = "application/x-www-form-urlencoded"
+            request.ContentType = contentType
             Dim bytes As Byte() = Encoding.UTF8.GetBytes(body)
             Using stream As Stream = request.GetRequestStream()
                 stream.Write(bytes, 0, bytes.Length)
@@ -143,10 +144,15 @@ Public Class ManagerSiteFixture
     ''' JavaScript escapes undone.
     ''' </summary>
     Public Function Callback(page As String, button As String, argument As String) As String
-        Dim fields As Dictionary(Of String, String) = HiddenFields(Fetch(page))
-        fields("__CALLBACKID") = button
-        fields("__CALLBACKPARAM") = argument
-        Return Regex.Unescape(Post(page, fields))
+        Return Callback(page, HiddenFields(Fetch(page)), button, argument)
+    End Function
+
+    ''' <summary>The same with the form of the page loaded before.</summary>
+    Public Function Callback(page As String, fields As Dictionary(Of String, String), button As String, argument As String) As String
+        Dim posted As New Dictionary(Of String, String)(fields)
+        posted("__CALLBACKID") = button
+        posted("__CALLBACKPARAM") = argument
+        Return Regex.Unescape(Post(page, posted))
     End Function
 
     Public Function SiteID(name As String) As String

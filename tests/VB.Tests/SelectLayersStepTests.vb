@@ -31,10 +31,7 @@ Public Class SelectLayersStepTests
     End Function
 
     Private Function Send(target As String, argument As String) As String
-        Dim fields As New Dictionary(Of String, String)(_fields)
-        fields("__CALLBACKID") = target
-        fields("__CALLBACKPARAM") = argument
-        Return Regex.Unescape(_site.Post(Page, fields))
+        Return _site.Callback(Page, _fields, target, argument)
     End Function
 
     ''' <summary>Picks a service in the browser: opens the data source (and the folder) first, as the user does.</summary>
@@ -48,19 +45,7 @@ Public Class SelectLayersStepTests
 
     ''' <summary>What the page's script gets from a page method (ScriptManager's PageMethods): a JSON post.</summary>
     Private Function PageMethod(body As String) As String
-        Dim request As HttpWebRequest = CType(WebRequest.Create(_site.BaseUrl & Page & "/HasAtleastOneLayer"), HttpWebRequest)
-        request.CookieContainer = _site.Cookies
-        request.Method = "POST"
-        request.ContentType = "application/json; charset=utf-8"
-        Dim bytes As Byte() = Encoding.UTF8.GetBytes(body)
-        Using stream As Stream = request.GetRequestStream()
-            stream.Write(bytes, 0, bytes.Length)
-        End Using
-        Using response As WebResponse = request.GetResponse()
-            Using reader As New StreamReader(response.GetResponseStream())
-                Return reader.ReadToEnd()
-            End Using
-        End Using
+        Return _site.Send(Page & "/HasAtleastOneLayer", body, "application/json; charset=utf-8")
     End Function
 
     Private Shared Function NodeID(reply As String, text As String) As String

@@ -27,10 +27,7 @@ Public Class WebApplicationWizardTests
     End Sub
 
     Private Function Send(page As String, fields As Dictionary(Of String, String), target As String, argument As String) As String
-        Dim posted As New Dictionary(Of String, String)(fields)
-        posted("__CALLBACKID") = target
-        posted("__CALLBACKPARAM") = argument
-        Return Regex.Unescape(_site.Post(page, posted))
+        Return _site.Callback(page, fields, target, argument)
     End Function
 
     ''' <summary>A callback of a step, with the form of the step loaded once before.</summary>
@@ -41,19 +38,7 @@ Public Class WebApplicationWizardTests
 
     ''' <summary>What a page's script gets from one of its page methods (ScriptManager's PageMethods): a JSON post.</summary>
     Private Function PageMethod(path As String, json As String) As String
-        Dim request As HttpWebRequest = CType(WebRequest.Create(_site.BaseUrl & path), HttpWebRequest)
-        request.CookieContainer = _site.Cookies
-        request.Method = "POST"
-        request.ContentType = "application/json; charset=utf-8"
-        Dim bytes As Byte() = Encoding.UTF8.GetBytes(json)
-        Using stream As Stream = request.GetRequestStream()
-            stream.Write(bytes, 0, bytes.Length)
-        End Using
-        Using response As WebResponse = request.GetResponse()
-            Using reader As New StreamReader(response.GetResponseStream())
-                Return Regex.Unescape(reader.ReadToEnd())
-            End Using
-        End Using
+        Return Regex.Unescape(_site.Send(path, json, "application/json; charset=utf-8"))
     End Function
 
     ''' <summary>The general step's Next: checks host, port and name and loads the template.</summary>
@@ -213,19 +198,7 @@ Public Class WebApplicationWizardTests
         Next
         body.AppendFormat("--{0}" & vbCrLf & "Content-Disposition: form-data; name=""uploadImage""; filename=""{1}""" & vbCrLf &
             "Content-Type: application/octet-stream" & vbCrLf & vbCrLf & "image bytes" & vbCrLf & "--{0}--" & vbCrLf, boundary, fileName)
-        Dim request As HttpWebRequest = CType(WebRequest.Create(_site.BaseUrl & page), HttpWebRequest)
-        request.CookieContainer = _site.Cookies
-        request.Method = "POST"
-        request.ContentType = "multipart/form-data; boundary=" & boundary
-        Dim bytes As Byte() = Encoding.UTF8.GetBytes(body.ToString())
-        Using stream As Stream = request.GetRequestStream()
-            stream.Write(bytes, 0, bytes.Length)
-        End Using
-        Using response As WebResponse = request.GetResponse()
-            Using reader As New StreamReader(response.GetResponseStream())
-                Return reader.ReadToEnd()
-            End Using
-        End Using
+        Return _site.Send(page, body.ToString(), "multipart/form-data; boundary=" & boundary)
     End Function
 
     ' The navigation configurator's upload frame stores an image in the images folder of the web application; other
