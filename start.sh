@@ -72,7 +72,9 @@ nohup fastcgi-mono-server4 /applications=/:"$SITE" /socket=tcp:127.0.0.1:"$FCGI_
   >"$RUN/fastcgi.log" 2>&1 &
 echo $! >"$RUN/fastcgi.pid"
 
+# the workers run as the user who starts the site, so they reach the checkout wherever it lies
 cat >"$RUN/nginx.conf" <<EOF
+user $(id -un) $(id -gn);
 worker_processes 1;
 pid $RUN/nginx.pid;
 error_log $RUN/nginx-error.log;
