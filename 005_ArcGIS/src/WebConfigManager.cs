@@ -1060,7 +1060,7 @@ public class WebConfigManager : IWebConfigManager
     
     private void SaveRules(Configuration cfg, List<AuthorizationRule> rules)
     {
-        if (rules == null || rules.Count <= 0) return;
+        if (rules == null) return; // an empty list is saved too: the last rule removed
         AuthorizationSection authSection = (AuthorizationSection)cfg.GetSection(S_AuthorizationSection);
 
         authSection.Rules.Clear();
