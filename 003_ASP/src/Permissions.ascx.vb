@@ -11,7 +11,7 @@ Public Class Framework_UserControls_Permissions_Permissions
     Inherits System.Web.UI.UserControl
 
     ''' <summary>
-    ''' Callback handler: the rules of the application siteID reach the browser as Permissions.Show([...]).
+    ''' Callback handler: the rules of the application siteID reach the browser as Permissions.Open([...]).
     ''' </summary>
     Protected Sub GetPermissions(ByVal sender As Object, ByVal e As EventArgs)
         Dim button As CallbackButton = CType(sender, CallbackButton)
@@ -25,7 +25,7 @@ Public Class Framework_UserControls_Permissions_Permissions
                 entries.Add(New With {.allow = rule.IsAllowRuleAction, .role = False, .name = user})
             Next
         Next
-        button.CallbackResults.Add(CallbackResult.CreateJavaScript("Permissions.Show(" & New JavaScriptSerializer().Serialize(entries) & ");"))
+        button.CallbackResults.Add(CallbackResult.CreateJavaScript("Permissions.Open(" & New JavaScriptSerializer().Serialize(entries) & ");"))
     End Sub
 
     ''' <summary>

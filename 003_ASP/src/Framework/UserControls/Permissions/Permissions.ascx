@@ -81,6 +81,12 @@ var Permissions = {
         Permissions.Show(Permissions.Rules);
     },
 
+    // The reply of btnGetPermissions: the dialog opens with the application's rules.
+    Open: function(rules) {
+        Permissions.Show(rules);
+        SiteManager._showDialog('<%= btnPermissionsDialogLaunch.ClientID %>');
+    },
+
     Save: function() {
         $get('<%= btnSavePermissions.ClientID %>').click();
     },
@@ -97,8 +103,6 @@ function showPermissionsModalDialog(siteName, siteID, isService, securityEnabled
     $get('PermissionsSiteName').appendChild(document.createTextNode(siteName));
     $get('PermissionsSecurityNote').style.display = securityEnabled == '1' ? 'none' : '';
     $get('PermissionsMessage').style.display = 'none';
-    Permissions.Show([]);
-    SiteManager._showDialog('<%= btnPermissionsDialogLaunch.ClientID %>');
     $get('<%= btnGetPermissions.ClientID %>').click();
 }
 </script>
