@@ -1063,12 +1063,14 @@ public class WebConfigManager : IWebConfigManager
         if (rules == null) return; // an empty list is saved too: the last rule removed
         AuthorizationSection authSection = (AuthorizationSection)cfg.GetSection(S_AuthorizationSection);
 
-        authSection.Rules.Clear();
+        // Mono: after Clear() of a collection that held rules, Add throws; rules are removed one by one
+        while (authSection.Rules.Count > 0) authSection.Rules.RemoveAt(0);
         foreach (AuthorizationRule rule in rules)
         {
             authSection.Rules.Add(rule);
         }
-        cfg.Save();
+        // Mono writes an emptied section only in full mode
+        cfg.Save(rules.Count > 0 ? ConfigurationSaveMode.Modified : ConfigurationSaveMode.Full);
     }
 
     private bool RemoveRule(Configuration config, string principal)

@@ -41,6 +41,14 @@ Partial Public Class BrowserTests
         Dim config As String = File.ReadAllText(Path.Combine(_site.AppsFolder, "App10", "web.config"))
         Assert.Contains("<allow roles=""Editors"" />", config)
         Assert.Contains("<deny users=""LOCAL\guest"" />", config)
+
+        ' one removed and saved over the rules the web.config holds
+        _driver.FindElement(By.CssSelector("#PermissionsRules a")).Click()
+        _driver.FindElement(By.CssSelector("input[id$=btnPermissionsOk]")).Click()
+        _wait.Until(Function(d) Not d.FindElement(By.Id("PermissionsSiteName")).Displayed)
+        config = File.ReadAllText(Path.Combine(_site.AppsFolder, "App10", "web.config"))
+        Assert.DoesNotContain("Editors", config)
+        Assert.Contains("<deny users=""LOCAL\guest"" />", config)
     End Sub
 
     <Fact>
