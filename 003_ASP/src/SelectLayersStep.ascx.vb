@@ -1628,6 +1628,7 @@ Partial Public Class Modules_Applications_Wizard_SelectLayersStep
         Dim defaultExtent As Envelope = Map2.PrimaryMapResourceInstance.MapInformation.DefaultExtent
         Map2.Extent = defaultExtent
         btn.CallbackResults.CopyFrom(Map2.CallbackResults)
+        btn.CallbackResults.Add(CallbackResult.CreateJavaScript("DisplayPreviewMap();"))
 
     End Sub
 

@@ -28,6 +28,12 @@ function loadScript(url) {
     document.getElementsByTagName('head')[0].appendChild(script);
 }
 
+// Map (MapControls.cs renders it): draws the map for an extent by the map's callback (data-callback); the reply
+// replaces the map, whose data-extent is the extent drawn.
+function Map_setExtent(id, minX, minY, maxX, maxY) {
+    new Function('argument', 'var context=null;' + document.getElementById(id).getAttribute('data-callback'))('Extent=' + [minX, minY, maxX, maxY].join(','));
+}
+
 // TreeViewPlus (TreeViewPlus.cs renders it): a click on a node's text selects it or, by its click behaviour,
 // opens or closes it; a click on its image opens or closes it. The tree's callback (data-callback) tells
 // the server, whose reply comes to processCallbackResult.

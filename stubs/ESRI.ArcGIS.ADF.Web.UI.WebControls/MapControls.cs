@@ -200,20 +200,99 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         }
 
         /// <summary>
-        /// Sends the re-rendered map contents in the callback results.
+        /// Sends the re-rendered map in the callback results, once: it is rendered when the reply is
+        /// written, so it shows the map as the callback leaves it.
         /// </summary>
         public void Refresh()
         {
-            System.IO.StringWriter html = new System.IO.StringWriter();
-            RenderContents(new HtmlTextWriter(html));
-            CallbackResults.Add(CallbackResult.CreateSetInnerContent(ClientID, html.ToString()));
+            if (!CallbackResults.Exists(result => result.Parameters.Length == 1 && result.Parameters[0] is RenderedMap))
+                CallbackResults.Add(new CallbackResult(this, "outercontent", new RenderedMap(this)));
+        }
+
+        private class RenderedMap
+        {
+            private readonly Map _map;
+
+            internal RenderedMap(Map map)
+            {
+                _map = map;
+            }
+
+            public override string ToString()
+            {
+                System.IO.StringWriter html = new System.IO.StringWriter();
+                _map.RenderControl(new HtmlTextWriter(html));
+                return html.ToString();
+            }
+        }
+
+        /// <summary>
+        /// The callback "Extent=xmin,ymin,xmax,ymax" (Map_setExtent in Callbacks.js) sets the extent.
+        /// </summary>
+        public override string GetCallbackResult()
+        {
+            string extent = CallbackUtility.ParseStringIntoNameValueCollection(_callbackArg)["Extent"];
+            if (!string.IsNullOrEmpty(extent))
+            {
+                double[] values = Array.ConvertAll(extent.Split(','), value => double.Parse(value, CultureInfo.InvariantCulture));
+                Extent = new Envelope(values[0], values[1], values[2], values[3]);
+            }
+            return base.GetCallbackResult();
+        }
+
+        private static int Pixels(System.Web.UI.WebControls.Unit size)
+        {
+            return size.Type == System.Web.UI.WebControls.UnitType.Pixel && size.Value > 0 ? (int)size.Value : 400;
+        }
+
+        /// <summary>
+        /// The extent drawn: the one set, else the primary resource's default extent, widened to the
+        /// proportions of the map's size; null without a primary resource.
+        /// </summary>
+        private Envelope ShownExtent
+        {
+            get
+            {
+                Envelope extent = Extent;
+                MapResourceItem primary = FindItem(PrimaryMapResource);
+                if (extent == null && primary != null && !primary.FailedToInitialize && primary.Resource is IMapResource)
+                    extent = ((IMapResource)primary.Resource).MapInformation.DefaultExtent;
+                return extent == null ? null : NavigationUtility.AdjustExtent(extent, Pixels(Width), Pixels(Height));
+            }
+        }
+
+        /// <summary>
+        /// The map of the item's resource drawn for the extent at the map's size, as a data url.
+        /// </summary>
+        private string DrawImage(MapResourceItem item, Envelope extent)
+        {
+            IMapResource resource = item.Resource as IMapResource;
+            if (resource == null || !resource.SupportsFunctionality(typeof(IMapFunctionality)))
+                return null;
+            IMapFunctionality functionality = (IMapFunctionality)resource.CreateFunctionality(typeof(IMapFunctionality), ID);
+            ImageDescriptor image = item.DisplaySettings.ImageDescriptor;
+            functionality.DisplaySettings.ImageDescriptor = new ImageDescriptor(image.ImageFormat, Pixels(Width), Pixels(Height));
+            functionality.DisplaySettings.ImageDescriptor.TransparentBackground = image.TransparentBackground;
+            MimeData drawn = functionality.DrawExtent(extent).MimeData;
+            return "data:" + drawn.ContentType + ";base64," + Convert.ToBase64String(drawn.Bytes);
+        }
+
+        /// <summary>
+        /// The items' images are stacked in the map; its callback statement is for Callbacks.js.
+        /// </summary>
+        protected override void AddAttributesToRender(HtmlTextWriter writer)
+        {
+            writer.AddStyleAttribute(HtmlTextWriterStyle.Position, "relative");
+            writer.AddStyleAttribute(HtmlTextWriterStyle.Overflow, "hidden");
+            base.AddAttributesToRender(writer);
+            writer.AddAttribute("data-callback", CallbackFunctionString);
         }
 
         protected override IEnumerable<KeyValuePair<string, object>> RenderedSettings
         {
             get
             {
-                Envelope extent = Extent;
+                Envelope extent = ShownExtent;
                 yield return Setting("PrimaryMapResource", PrimaryMapResource);
                 yield return Setting("ScrollWheelZoom", ScrollWheelZoom);
                 yield return Setting("EnableProgressBar", EnableProgressBar);
@@ -223,7 +302,8 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         }
 
         /// <summary>
-        /// One div per resource item, the primary one first, with its name and state.
+        /// One div per resource item, the primary one first, with its name and state and the image of
+        /// its visible map for the shown extent; the first item of the manager lies on top.
         /// </summary>
         protected override void RenderContents(HtmlTextWriter writer)
         {
@@ -234,10 +314,18 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             MapResourceItem primary = FindItem(PrimaryMapResource);
             if (primary != null && items.Remove(primary))
                 items.Insert(0, primary);
+            Envelope extent = ShownExtent;
             foreach (MapResourceItem item in items)
-                writer.Write("<div class=\"mapResource\" data-name=\"{0}\" data-visible=\"{1}\" data-failed=\"{2}\"></div>",
-                    HttpUtility.HtmlAttributeEncode(item.Name), item.DisplaySettings == null || item.DisplaySettings.Visible ? "true" : "false",
-                    item.FailedToInitialize ? "true" : "false");
+            {
+                bool visible = item.DisplaySettings == null || item.DisplaySettings.Visible;
+                writer.Write("<div class=\"mapResource\" data-name=\"{0}\" data-visible=\"{1}\" data-failed=\"{2}\" style=\"position:absolute;left:0;top:0;z-index:{3}\">",
+                    HttpUtility.HtmlAttributeEncode(item.Name), visible ? "true" : "false",
+                    item.FailedToInitialize ? "true" : "false", items.Count - manager.ResourceItems.IndexOf(item));
+                string image = extent != null && visible && !item.FailedToInitialize ? DrawImage(item, extent) : null;
+                if (image != null)
+                    writer.Write("<img src=\"{0}\" alt=\"\" />", image);
+                writer.Write("</div>");
+            }
         }
     }
 
@@ -388,6 +476,16 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
                 if (DisplayCharacter != null)
                     yield return Setting("DisplayCharacter", DisplayCharacter.FontName + ":" + DisplayCharacter.CharacterIndex.ToString(CultureInfo.InvariantCulture));
             }
+        }
+
+        /// <summary>
+        /// It lies over the map, at the top left of the map's container.
+        /// </summary>
+        protected override void AddAttributesToRender(HtmlTextWriter writer)
+        {
+            writer.AddStyleAttribute(HtmlTextWriterStyle.Position, "absolute");
+            writer.AddStyleAttribute(HtmlTextWriterStyle.ZIndex, "10");
+            base.AddAttributesToRender(writer);
         }
 
         protected override void RenderContents(HtmlTextWriter writer)

@@ -177,13 +177,14 @@ function _setExtent(minX, minY, maxX, maxY) {
     $get('txtRightY').value = maxY;
 }
 
-// Zooming halves or doubles the extent about its centre.
+// Zooming halves or doubles the extent about its centre; the map is drawn for it.
 function _zoom(factor) {
     var minX = parseFloat($get('txtLeftX').value), minY = parseFloat($get('txtLeftY').value);
     var maxX = parseFloat($get('txtRightX').value), maxY = parseFloat($get('txtRightY').value);
     if (isNaN(minX + minY + maxX + maxY)) return;
     var cx = (minX + maxX) / 2, cy = (minY + maxY) / 2, dx = (maxX - minX) * factor / 2, dy = (maxY - minY) * factor / 2;
     _setExtent(cx - dx, cy - dy, cx + dx, cy + dy);
+    Map_setExtent('Map2', cx - dx, cy - dy, cx + dx, cy + dy);
 }
 
 function ZoomIn() { _zoom(0.5); }
