@@ -172,6 +172,37 @@ Public Class BrowserTests
     End Sub
 
     <Fact>
+    Public Sub WizardSetsACustomExtentOnThePreviewMap()
+        OpenMenuItem("WebApplicationWizard", "TabsPanel")
+        WaitForStep("NewWebSiteStep", "txtSiteName")
+        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Harbour")
+        Dim port As IWebElement = _driver.FindElement(By.Id("txtPortNum"))
+        port.Clear()
+        port.SendKeys("8080")
+        _driver.FindElement(By.Id("btnNext")).Click()
+        WaitForStep("SelectLayersStep", "lstPrimaryMapResources")
+        _driver.FindElement(By.Id("LinkButton1")).Click()
+        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=DataSource]"))))
+        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource]"))))
+        _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 2)
+
+        ' the World map (-180,-90,180,90) drawn 600x350 px, then zoomed in about its centre
+        _wait.IgnoreExceptionTypes(GetType(StaleElementReferenceException)) ' a callback replaces the whole map
+        _driver.FindElement(By.Id("rdoUseCustomExtent")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("txtRightY")).GetAttribute("value") = "105")
+        Assert.StartsWith("data:image/png;base64,", _driver.FindElement(By.CssSelector("#Map2 img")).GetAttribute("src"))
+        _driver.FindElement(By.Id("imgZoomSliderTop")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("Map2")).GetAttribute("data-extent") = "-90,-52.5,90,52.5")
+        _driver.FindElement(By.Id("btnSetMapExtent")).Click()
+        _wait.Until(Function(d) Not d.FindElement(By.Id("MapPreviewPanel")).Displayed)
+        _driver.FindElement(By.Id("btnFinish")).Click()
+        ' Finish writes the page before it enters the application in Sites.xml
+        _wait.Until(Function(d) _site.SiteID("Harbour") IsNot Nothing)
+
+        Assert.Contains("Extent=""-90,-52.5,90,52.5""", File.ReadAllText(Path.Combine(_site.AppsFolder, "Harbour", "default.aspx")))
+    End Sub
+
+    <Fact>
     Public Sub SettingsAreChanged()
         OpenMenuItem("Settings", "txtPortNum")
         Dim host As IWebElement = _driver.FindElement(By.Id("txtHostName"))
