@@ -270,7 +270,7 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             if (resource == null || !resource.SupportsFunctionality(typeof(IMapFunctionality)))
                 return null;
             IMapFunctionality functionality = (IMapFunctionality)resource.CreateFunctionality(typeof(IMapFunctionality), ID);
-            ImageDescriptor image = item.DisplaySettings.ImageDescriptor;
+            ImageDescriptor image = (item.DisplaySettings ?? new DisplaySettings()).ImageDescriptor;
             functionality.DisplaySettings.ImageDescriptor = new ImageDescriptor(image.ImageFormat, Pixels(Width), Pixels(Height));
             functionality.DisplaySettings.ImageDescriptor.TransparentBackground = image.TransparentBackground;
             MimeData drawn = functionality.DrawExtent(extent).MimeData;

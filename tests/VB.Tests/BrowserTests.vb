@@ -175,7 +175,7 @@ Public Class BrowserTests
     Public Sub WizardSetsACustomExtentOnThePreviewMap()
         OpenMenuItem("WebApplicationWizard", "TabsPanel")
         WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Harbour")
+        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Coast")
         Dim port As IWebElement = _driver.FindElement(By.Id("txtPortNum"))
         port.Clear()
         port.SendKeys("8080")
@@ -197,9 +197,9 @@ Public Class BrowserTests
         _wait.Until(Function(d) Not d.FindElement(By.Id("MapPreviewPanel")).Displayed)
         _driver.FindElement(By.Id("btnFinish")).Click()
         ' Finish writes the page before it enters the application in Sites.xml
-        _wait.Until(Function(d) _site.SiteID("Harbour") IsNot Nothing)
+        _wait.Until(Function(d) _site.SiteID("Coast") IsNot Nothing)
 
-        Assert.Contains("Extent=""-90,-52.5,90,52.5""", File.ReadAllText(Path.Combine(_site.AppsFolder, "Harbour", "default.aspx")))
+        Assert.Contains("Extent=""-90,-52.5,90,52.5""", File.ReadAllText(Path.Combine(_site.AppsFolder, "Coast", "default.aspx")))
     End Sub
 
     <Fact>
