@@ -32,6 +32,8 @@ public class GlobalResourceProviderFactory : ResourceProviderFactory
         {
             _baseName = classKey.StartsWith("Resources.") ? classKey : "Resources." + classKey;
             _resourceManager = new ResourceManager(_baseName, typeof(GlobalResourceProviderFactory).Assembly);
+            // the pages read "OK" also as "Ok", and a .resx can't hold keys that differ only in case
+            _resourceManager.IgnoreCase = true;
         }
 
         public object GetObject(string resourceKey, CultureInfo culture)

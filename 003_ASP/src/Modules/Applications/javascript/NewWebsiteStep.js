@@ -1,6 +1,6 @@
 // The wizard's first step (NewWebSiteStep.aspx): name, description, host, port and template of the new web
 // application. Next sends them to the server (btnIsValidWebApplication, whose arguments read the globals
-// below); ValidationOnReturn gets its answer.
+// below); ValidationOnReturn gets its answer. In edit mode Next goes on to the next step.
 var g_hostName = '';
 var g_portNum = '';
 var g_virtualDir = '';
@@ -71,6 +71,11 @@ function SaveChangesToDescription(box) {
 
 function ValidateWebApplication() {
     ClearErrors(document);
+    // editing: the application keeps its name, host and port, so there is no new one to check
+    if (parent.ApplicationBuilderWizard.IsEditMode) {
+        parent.ApplicationBuilderWizard.NextWizardStep('NewWebSiteStep');
+        return;
+    }
     g_hostName = $get('txtHostName').value.replace(/^\s+|\s+$/g, '');
     g_portNum = $get('txtPortNum').value.replace(/^\s+|\s+$/g, '');
     g_virtualDir = $get('txtSiteName').value.replace(/^\s+|\s+$/g, '');

@@ -1,5 +1,5 @@
 // The wizard's Tasks step (SelectTasksStep.aspx): tasks picked from the available ones, arranged in folders,
-// renamed in place, configured (the configurator shows after a partial postback of btnConfigure2), their
+// renamed in place, configured (the configurator shows after the postback of btnConfigure2), their
 // supporting services and geocoding settings; Next checks the tasks' configurations (TaskValidator). The
 // callback buttons read the globals below.
 var g_selectedNodeName = '';
@@ -106,22 +106,22 @@ function StartEdit(cell, finishButtonId) {
     box.onblur = function() { finish(true); };
 }
 
-// Configure: the server loads the task's configurator in a partial postback and says in visibleDialog
-// what to show: the configurator, the services dialog (a service is missing) or a message.
+// Configure: the server loads the task's configurator in a postback of btnConfigure2 and says in visibleDialog
+// what to show when the page comes back (pageLoad): the configurator, the services dialog (a service is
+// missing) or a message.
 function doConfigureTask() {
     $get('imgProgressBarConfigure').style.display = '';
     $get('lblConfigureMsg').innerHTML = '';
-    var requests = Sys.WebForms.PageRequestManager.getInstance();
-    var onEnd = function() {
-        requests.remove_endRequest(onEnd);
-        $get('imgProgressBarConfigure').style.display = 'none';
-        var dialog = $get('visibleDialog').value, message = $get('configuratorMessage').value;
-        if (dialog == 'taskConfigurator') _showPopup('btnLaunchTaskPanelPopup');
-        else if (dialog == 'servicesDialog') { showDataSourceDiscoveryModalDialog(); showServiceAddFailedMessage(message); }
-        else if (dialog == 'fail') $get('lblConfigureMsg').appendChild(document.createTextNode(message));
-    };
-    requests.add_endRequest(onEnd);
     $get('btnConfigure2').click();
+}
+
+function pageLoad() {
+    var field = $get('visibleDialog'), dialog = field.value, message = $get('configuratorMessage').value;
+    field.value = 'none';
+    $get('imgProgressBarConfigure').style.display = 'none';
+    if (dialog == 'taskConfigurator') _showPopup('btnLaunchTaskPanelPopup');
+    else if (dialog == 'servicesDialog') { showDataSourceDiscoveryModalDialog(); showServiceAddFailedMessage(message); }
+    else if (dialog == 'fail') $get('lblConfigureMsg').appendChild(document.createTextNode(message));
 }
 
 function HideTaskConfigurator() {
