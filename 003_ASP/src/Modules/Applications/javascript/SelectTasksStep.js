@@ -128,11 +128,12 @@ function HideTaskConfigurator() {
     _hidePopup('TaskPanelPopupExtender');
 }
 
-// The service the task needs was picked: the configurator opens when it could be set up.
-function OnServicePicked(initialized, message) {
+// The service the task needs was picked: the configurator opens when it could be set up (the server sends
+// the service's FailedToInitialize and its failure).
+function OnServicePicked(failed, message) {
     hideDataSourceDiscoveryModalDialog();
     NotifyWizardOfDataSourceChange();
-    if (initialized == 'true') doConfigureTask();
+    if (failed != 'true') doConfigureTask();
     else if (message) $get('lblConfigureMsg').appendChild(document.createTextNode(message));
 }
 
