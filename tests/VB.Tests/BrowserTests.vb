@@ -192,4 +192,68 @@ Public Class BrowserTests
         Assert.Equal("8086", _driver.FindElement(By.Id("txtPortNum")).GetAttribute("value"))
         Assert.Equal("gis.example.com", _driver.FindElement(By.Id("txtInternetHostName")).GetAttribute("value"))
     End Sub
+
+    ''' <summary>Adds the services browser's first map service on the Layers step.</summary>
+    Private Sub AddMapService()
+        WaitForStep("SelectLayersStep", "lstPrimaryMapResources")
+        _driver.FindElement(By.Id("LinkButton1")).Click()
+        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=DataSource]"))))
+        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource]"))))
+        _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 2)
+    End Sub
+
+    ''' <summary>Next through the steps; with no step left, Finish and back to the list of applications.</summary>
+    Private Sub NextTo(ParamArray stepPages As String())
+        For Each stepPage As String In stepPages
+            _driver.FindElement(By.Id("btnNext")).Click()
+            WaitForStep(stepPage, "btnFinish")
+        Next
+        If stepPages.Length > 0 Then Return
+        _driver.FindElement(By.Id("btnFinish")).Click()
+        _wait.Until(Function(d)
+                        d.SwitchTo().DefaultContent()
+                        d.SwitchTo().Frame("ContentFrame")
+                        Return d.FindElements(By.Id("SitesListingPanel")).Count > 0 AndAlso d.FindElement(By.Id("SitesListingPanel")).Text.Contains(" of ")
+                    End Function)
+    End Sub
+
+    <Fact>
+    Public Sub WizardEditsAnApplicationByNext()
+        OpenMenuItem("ManageWebApplications", "SitesListingPanel")
+        _driver.FindElement(By.Id(ShowApplication("App10") & "_EditBtn")).Click()
+        WaitForStep("NewWebSiteStep", "txtSiteName")
+        _driver.FindElement(By.Id("btnNext")).Click()
+        AddMapService()
+        NextTo("SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep")
+        _driver.FindElement(By.Id("txtTitle")).SendKeys(Keys.Control & "a" & Keys.Null & "Lake Views" & Keys.Tab)
+        NextTo("LocalServersStep", "SummaryStep")
+        NextTo()
+
+        Assert.Contains("<title>Lake Views</title>", File.ReadAllText(Path.Combine(_site.AppsFolder, "App10", "default.aspx")))
+    End Sub
+
+    <Fact>
+    Public Sub WizardConfiguresATasksTitle()
+        OpenMenuItem("WebApplicationWizard", "TabsPanel")
+        WaitForStep("NewWebSiteStep", "txtSiteName")
+        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Ponds")
+        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
+        _driver.FindElement(By.Id("btnNext")).Click()
+        AddMapService()
+        NextTo("SelectTasksStep")
+        _driver.FindElement(By.Id("LinkButton1")).Click()
+        _wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='AvailableTasks']//span[.='Search Attributes']"))).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("btnAvailableTasksOk")).Enabled)
+        _driver.FindElement(By.Id("btnAvailableTasksOk")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("SelectedTasks")).Text = "Search Attributes")
+        _driver.FindElement(By.Id("btnConfigure")).Click()
+        Dim title As IWebElement = _wait.Until(Function(d) d.FindElement(By.Id("taskConfigurator_title")))
+        _wait.Until(Function(d) title.Displayed)
+        title.SendKeys(Keys.Control & "a" & Keys.Null & "Find Ponds")
+        _driver.FindElement(By.CssSelector("#taskConfigurator input[value=OK]")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("SelectedTasks")).Text = "Find Ponds")
+        NextTo()
+
+        Assert.Contains("Title=""Find Ponds""", File.ReadAllText(Path.Combine(_site.AppsFolder, "Ponds", "default.aspx")))
+    End Sub
 End Class
