@@ -148,24 +148,9 @@ Public Class BrowserTests
         port.SendKeys("8080")
         _driver.FindElement(By.Id("btnNext")).Click()
 
-        WaitForStep("SelectLayersStep", "lstPrimaryMapResources")
-        _driver.FindElement(By.Id("LinkButton1")).Click()
-        Dim server As IWebElement = _wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=DataSource]")))
-        DoubleClick(server)
-        Dim service As IWebElement = _wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource]")))
-        DoubleClick(service)
-        _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 2)
-
-        For Each stepPage As String In {"SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep", "LocalServersStep", "SummaryStep"}
-            _driver.FindElement(By.Id("btnNext")).Click()
-            WaitForStep(stepPage, "btnFinish")
-        Next
-        _driver.FindElement(By.Id("btnFinish")).Click()
-        _wait.Until(Function(d)
-                        d.SwitchTo().DefaultContent()
-                        d.SwitchTo().Frame("ContentFrame")
-                        Return d.FindElements(By.Id("SitesListingPanel")).Count > 0 AndAlso d.FindElement(By.Id("SitesListingPanel")).Text.Contains(" of ")
-                    End Function)
+        AddMapService()
+        NextTo("SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep", "LocalServersStep", "SummaryStep")
+        NextTo()
 
         Assert.NotNull(_site.SiteID("Parks"))
         Assert.True(File.Exists(Path.Combine(_site.AppsFolder, "Parks", "web.config")))
@@ -180,11 +165,7 @@ Public Class BrowserTests
         port.Clear()
         port.SendKeys("8080")
         _driver.FindElement(By.Id("btnNext")).Click()
-        WaitForStep("SelectLayersStep", "lstPrimaryMapResources")
-        _driver.FindElement(By.Id("LinkButton1")).Click()
-        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=DataSource]"))))
-        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource]"))))
-        _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 2)
+        AddMapService()
 
         ' the World map (-180,-90,180,90) drawn 600x350 px, then zoomed in about its centre
         _wait.IgnoreExceptionTypes(GetType(StaleElementReferenceException)) ' a callback replaces the whole map
