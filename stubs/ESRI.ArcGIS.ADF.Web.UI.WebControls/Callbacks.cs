@@ -496,15 +496,29 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             }
         }
 
+        /// <summary>
+        /// The click script is in the onclick attribute from Load on, so the page's PreRender can read it
+        /// (and build other buttons' clicks from it); it is written afresh when the button renders.
+        /// </summary>
+        protected override void OnLoad(EventArgs e)
+        {
+            base.OnLoad(e);
+            SetClickScript();
+        }
+
+        private void SetClickScript()
+        {
+            string argument = string.IsNullOrEmpty(CallbackArgumentsJavaScript) ? "''" : CallbackArgumentsJavaScript.TrimEnd(' ', ';');
+            Attributes["onclick"] = "var argument=(" + argument + ");var context=null;" + CallbackFunctionString + ";return false;";
+        }
+
         protected override void AddAttributesToRender(HtmlTextWriter writer)
         {
+            SetClickScript();
             base.AddAttributesToRender(writer);
             writer.AddAttribute(HtmlTextWriterAttribute.Type, "button");
             writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID);
             writer.AddAttribute(HtmlTextWriterAttribute.Value, Text);
-            string argument = string.IsNullOrEmpty(CallbackArgumentsJavaScript) ? "''" : CallbackArgumentsJavaScript;
-            writer.AddAttribute(HtmlTextWriterAttribute.Onclick,
-                "var argument=(" + argument + ");var context=null;" + CallbackFunctionString + ";return false;");
         }
 
         public override void RaiseCallbackEvent(string eventArgument)
