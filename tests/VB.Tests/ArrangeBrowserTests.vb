@@ -1,0 +1,63 @@
+Imports System.IO
+Imports OpenQA.Selenium
+
+''' <summary>The arrows of the wizard's Layers and Tasks steps and the Tasks step's folders.</summary>
+Partial Public Class BrowserTests
+
+    ''' <summary>Starts a new application on port 8080 and adds the first map service on the Layers step.</summary>
+    Private Sub StartApplication(name As String)
+        OpenMenuItem("WebApplicationWizard", "TabsPanel")
+        WaitForStep("NewWebSiteStep", "txtSiteName")
+        _driver.FindElement(By.Id("txtSiteName")).SendKeys(name)
+        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
+        _driver.FindElement(By.Id("btnNext")).Click()
+        AddMapService()
+    End Sub
+
+    ''' <summary>Clicks an arrow once the selection has enabled it.</summary>
+    Private Sub ClickArrow(id As String)
+        _wait.Until(Function(d) d.FindElement(By.Id(id)).GetCssValue("opacity") = "1")
+        _driver.FindElement(By.Id(id)).Click()
+    End Sub
+
+    <Fact>
+    Public Sub WizardMovesAMapServiceUp()
+        StartApplication("Harbor")
+        _driver.FindElement(By.Id("LinkButton1")).Click()
+        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=Folder][itemdisplayname=City]"))))
+        DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource][itemdisplayname=Streets]"))))
+        _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 3)
+        _driver.FindElement(By.XPath("//*[@id='SelectedMapServicesTree']//span[.='Streets']")).Click()
+        ' its properties show once the server has it selected
+        _wait.Until(Function(d) d.FindElement(By.TagName("body")).Text.Contains("City/Streets/MapServer"))
+        _driver.FindElement(By.Id("btnUp")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("SelectedMapServicesTree")).Text.Replace(vbCr, "") = "Streets" & vbLf & "World")
+        _driver.FindElement(By.Id("btnFinish")).Click()
+        _wait.Until(Function(d) _site.SiteID("Harbor") IsNot Nothing)
+
+        Dim page As String = File.ReadAllText(Path.Combine(_site.AppsFolder, "Harbor", "default.aspx"))
+        Assert.InRange(page.IndexOf("Name=""Streets"""), 0, page.IndexOf("Name=""World""") - 1)
+    End Sub
+
+    <Fact>
+    Public Sub WizardMovesATaskIntoANewFolder()
+        StartApplication("Marsh")
+        NextTo("SelectTasksStep")
+        _driver.FindElement(By.Id("LinkButton1")).Click()
+        _wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='AvailableTasks']//span[.='Search Attributes']"))).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("btnAvailableTasksOk")).Enabled)
+        _driver.FindElement(By.Id("btnAvailableTasksOk")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("SelectedTasks")).Text = "Search Attributes")
+        _driver.FindElement(By.Id("btnAddFolder")).Click()
+        ' the new folder's name typed in place
+        DoubleClick(_wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='SelectedTasks']//span[.='New Folder']"))))
+        _driver.FindElement(By.CssSelector("#SelectedTasks input")).SendKeys(Keys.Control & "a" & Keys.Null & "Finders" & Keys.Enter)
+        _wait.Until(Function(d) d.FindElements(By.XPath("//*[@id='SelectedTasks']//span[.='Finders']")).Count = 1)
+        _driver.FindElement(By.XPath("//*[@id='SelectedTasks']//span[.='Search Attributes']")).Click()
+        ClickArrow("btnRight")
+        _wait.Until(Function(d) d.FindElements(By.XPath("//*[@id='SelectedTasks']//li[span='Finders']//span[.='Search Attributes']")).Count = 1)
+        NextTo()
+
+        Assert.Contains("Title=""Search Attributes"" NavigationPath=""Finders""", File.ReadAllText(Path.Combine(_site.AppsFolder, "Marsh", "default.aspx")))
+    End Sub
+End Class
