@@ -25,17 +25,20 @@ AjaxControlToolkit.ModalPopupBehavior.prototype = {
             e.preventDefault();
         }));
     },
+    // A popup shown while another is open goes over it.
     show: function() {
         var state = this._state, popup = $get(state.PopupControlID), root = document.documentElement;
+        var zIndex = AjaxControlToolkit.ModalPopupBehavior._zIndex = (AjaxControlToolkit.ModalPopupBehavior._zIndex || 9998) + 2;
         if (!this._background) {
             this._background = document.createElement('div');
             this._background.className = state.BackgroundCssClass || '';
-            this._background.style.cssText = 'position:fixed;left:0;top:0;width:100%;height:100%;z-index:10000';
+            this._background.style.cssText = 'position:fixed;left:0;top:0;width:100%;height:100%';
             document.body.appendChild(this._background);
         }
         this._background.style.display = '';
+        this._background.style.zIndex = zIndex;
         popup.style.position = 'fixed';
-        popup.style.zIndex = 10001;
+        popup.style.zIndex = zIndex + 1;
         popup.style.display = '';
         popup.style.left = (state.X >= 0 ? state.X : Math.max(0, (root.clientWidth - popup.offsetWidth) / 2)) + 'px';
         popup.style.top = (state.Y >= 0 ? state.Y : Math.max(0, (root.clientHeight - popup.offsetHeight) / 2)) + 'px';

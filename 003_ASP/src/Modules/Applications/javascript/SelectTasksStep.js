@@ -119,6 +119,7 @@ function pageLoad() {
     var field = $get('visibleDialog'), dialog = field.value, message = $get('configuratorMessage').value;
     field.value = 'none';
     $get('imgProgressBarConfigure').style.display = 'none';
+    $get('cmdAddService').onclick = function() { showDataSourceDiscoveryModalDialog(); return false; };
     if (dialog == 'taskConfigurator') _showPopup('btnLaunchTaskPanelPopup');
     else if (dialog == 'servicesDialog') { showDataSourceDiscoveryModalDialog(); showServiceAddFailedMessage(message); }
     else if (dialog == 'fail') $get('lblConfigureMsg').appendChild(document.createTextNode(message));
@@ -129,11 +130,12 @@ function HideTaskConfigurator() {
 }
 
 // The service the task needs was picked: the configurator opens when it could be set up (the server sends
-// the service's FailedToInitialize and its failure).
+// the service's FailedToInitialize and its failure). One added with Add of the open Supporting services
+// dialog is listed there.
 function OnServicePicked(failed, message) {
     hideDataSourceDiscoveryModalDialog();
     NotifyWizardOfDataSourceChange();
-    if (failed != 'true') doConfigureTask();
+    if (failed != 'true' && $get('SelectedTasksPanel').style.display == 'none') doConfigureTask();
     else if (message) $get('lblConfigureMsg').appendChild(document.createTextNode(message));
 }
 
@@ -207,9 +209,7 @@ var TaskValidator = {
     },
 
     OnValidationFailure: function(doc, message) {
-        var label = doc.getElementById('Label5');
-        label.innerHTML = '';
-        label.appendChild(doc.createTextNode(message));
+        doc.getElementById('Label5').innerHTML = message;
         _showPopup('btnLaunchInvalidTaskConfigurationsPanel');
     }
 };
