@@ -9,7 +9,7 @@ Partial Public Class BrowserTests
     Public Sub SupportingServicesAddAndDeleteAGeocodeServiceThatFinishWrites()
         OpenMenuItem("WebApplicationWizard", "TabsPanel")
         WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Harbour")
+        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Marina")
         _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
         _driver.FindElement(By.Id("btnNext")).Click()
         AddMapService()
@@ -34,7 +34,7 @@ Partial Public Class BrowserTests
         _driver.FindElement(By.Id("btnSelectedTasksOk")).Click()
         NextTo()
 
-        Dim page As String = File.ReadAllText(Path.Combine(_site.AppsFolder, "Harbour", "default.aspx"))
+        Dim page As String = File.ReadAllText(Path.Combine(_site.AppsFolder, "Marina", "default.aspx"))
         Assert.Single(Regex.Matches(page, "<esri:GeocodeResourceItem "))
         Assert.Matches("<esri:GeocodeResourceItem [^>]*Name=""Addresses""[^>]*ResourceDefinition=City%2FAddresses%2FGeocodeServer", page)
     End Sub
