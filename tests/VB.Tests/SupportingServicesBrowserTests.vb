@@ -10,6 +10,8 @@ Partial Public Class BrowserTests
         OpenMenuItem("WebApplicationWizard", "TabsPanel")
         WaitForStep("NewWebSiteStep", "txtSiteName")
         _driver.FindElement(By.Id("txtSiteName")).SendKeys("Marina")
+        ' the web site of the web server stand-in (the settings' default host and port may have been changed)
+        _driver.FindElement(By.Id("txtHostName")).SendKeys(Keys.Control & "a" & Keys.Null & "localhost")
         _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
         _driver.FindElement(By.Id("btnNext")).Click()
         AddMapService()
