@@ -86,10 +86,10 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
     }
 
     /// <summary>
-    /// Definer of a data source of the GIS server stand-in (ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource):
-    /// the url of the server's services and an optional identity. It renders a box for each and two
-    /// buttons; its callback argument "EventArg=define&amp;definition=..&amp;user=..&amp;password=..&amp;domain=.."
-    /// (values URI-encoded) completes the definition, "EventArg=cancel" cancels it.
+    /// Definer of a data source of the GIS server stand-in (ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource or
+    /// the subclass registered for its type): the url of the server's services (a local server's host name) and an optional
+    /// identity. It renders a box for each and two buttons; its callback argument
+    /// "EventArg=define&amp;definition=..&amp;user=..&amp;password=..&amp;domain=.." (values URI-encoded) completes the definition, "EventArg=cancel" cancels it.
     /// </summary>
     public class GISServerDefiner : DataSourceDefinerWeb
     {
@@ -98,9 +98,10 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
             error = string.Empty;
             try
             {
-                ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource dataSource = new ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource();
-                dataSource.DataSourceDefinition = Definition;
-                return dataSource.GetDataSourceInfoTree(new DataSourceInfo(Definition, Identity, DataSourceType), ResourceTypes, includeResources);
+                DataSourceInfo info = new DataSourceInfo(Definition, Identity, DataSourceType);
+                ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource dataSource =
+                    (ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource)DataSourceDiscovery.CreateDataSourceInstance(null, info);
+                return dataSource.GetDataSourceInfoTree(info, ResourceTypes, includeResources);
             }
             catch (Exception ex)
             {

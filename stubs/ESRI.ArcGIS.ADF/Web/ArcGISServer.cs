@@ -1,6 +1,8 @@
 // Stand-in for the ESRI ADF map server data source library (not served by any registry): members called by the project only.
 using System;
 using System.Collections.Generic;
+using System.Configuration;
+using System.Net;
 using System.Web.SessionState;
 
 namespace ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer
@@ -40,12 +42,23 @@ namespace ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer
     }
 
     /// <summary>
-    /// The data source of a GIS server on the local network ("ArcGIS Server Local"). Server
+    /// The data source of a GIS server on the local network ("ArcGIS Server Local"). Its definition is
+    /// the server's host name; its services are at the url that the appSetting "LocalGISServer:&lt;host&gt;"
+    /// gives for that host (the GIS server stand-in's for this machine). Server
     /// contexts that are not pooled belong to one session: they are kept in it under keys
     /// starting with NonPooledContextKeyPrefix and released when the session ends.
     /// </summary>
-    public class GISDataSourceLocal
+    public class GISDataSourceLocal : GISDataSource
     {
+        protected override string ServicesUrl
+        {
+            get
+            {
+                return ConfigurationManager.AppSettings["LocalGISServer:" + DataSourceDefinition]
+                    ?? throw new WebException(string.Format("No GIS server is known on the host '{0}'.", DataSourceDefinition));
+            }
+        }
+
         public const string NonPooledContextKeyPrefix = "ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.NonPooledContext.";
 
         /// <summary>

@@ -1,7 +1,8 @@
 // Stand-in for the ESRI ADF map server data source (not served by any registry): a data source that
 // reaches the GIS server stand-in (stubs/GISServer/Services.cs) over HTTP. Its definition is the url
-// of the server's services (e.g. http://127.0.0.1:8096/services); a resource definition is the
-// service's path under it, "<folder>/<name>/<type>" (type MapServer, GeocodeServer or GPServer).
+// of the server's services (e.g. http://127.0.0.1:8096/services), a local connection's a host name
+// (GISDataSourceLocal in ArcGISServer.cs); a resource definition is the service's path under it,
+// "<folder>/<name>/<type>" (type MapServer, GeocodeServer or GPServer).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -40,9 +41,15 @@ namespace ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer
         public string DataSourceDefinition { get; set; }
         public string Identity { get; set; }
 
+        /// <summary>The url of the server's services.</summary>
+        protected virtual string ServicesUrl
+        {
+            get { return DataSourceDefinition; }
+        }
+
         internal XmlElement Get(string path)
         {
-            string url = DataSourceDefinition.TrimEnd('/') + (string.IsNullOrEmpty(path) ? string.Empty : "/" + path);
+            string url = ServicesUrl.TrimEnd('/') + (string.IsNullOrEmpty(path) ? string.Empty : "/" + path);
             using (WebClient client = new WebClient())
             {
                 client.Encoding = Encoding.UTF8;
@@ -55,7 +62,7 @@ namespace ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer
         internal byte[] GetBytes(string path)
         {
             using (WebClient client = new WebClient())
-                return client.DownloadData(DataSourceDefinition.TrimEnd('/') + "/" + path);
+                return client.DownloadData(ServicesUrl.TrimEnd('/') + "/" + path);
         }
 
         private static ResourceType? TypeOf(string serviceType)
