@@ -1149,7 +1149,9 @@ public class WebConfigManager : IWebConfigManager
         status = string.Empty;
         try
         {
-            config.Save();
+            // Mono saves none of the identity section's values (its IdentitySection.Unmerge does nothing) and fails on
+            // the empty section it protects: the section is written into the file, encrypted by its provider
+            WriteIdentitySection(config.FilePath, identity);
         }
         catch (Exception e)
         {
@@ -1158,6 +1160,31 @@ public class WebConfigManager : IWebConfigManager
         }
 
         return result;
+    }
+
+    private void WriteIdentitySection(string webConfigPath, IdentitySection identity)
+    {
+        XmlDocument xDoc = new XmlDocument();
+        xDoc.Load(webConfigPath);
+        XmlElement section = xDoc.CreateElement("identity");
+        section.SetAttribute("impersonate", identity.Impersonate ? "true" : "false");
+        section.SetAttribute("userName", identity.UserName);
+        section.SetAttribute("password", identity.Password);
+        ProtectedConfigurationProvider provider = identity.SectionInformation.ProtectionProvider;
+        if (provider != null)
+        {
+            XmlNode encrypted = provider.Encrypt(section);
+            section = xDoc.CreateElement("identity");
+            section.SetAttribute("configProtectionProvider", provider.Name);
+            section.AppendChild(xDoc.ImportNode(encrypted, true));
+        }
+
+        XmlNode systemWeb = xDoc.SelectSingleNode("configuration/system.web");
+        XmlNode oldSection = systemWeb.SelectSingleNode("identity");
+        if (oldSection != null)
+            systemWeb.RemoveChild(oldSection);
+        systemWeb.AppendChild(section);
+        xDoc.Save(webConfigPath);
     }
 
     public bool GetIdentity(ISite site, out bool isImpersonate, out string username, out string password, out string status)

@@ -108,6 +108,36 @@ namespace CSharp.Tests
             Assert.Contains("<pages theme=\"Blue_Bridge\">", text);
             Assert.Contains("<add tagPrefix=\"esri\" namespace=\"ESRI.ArcGIS.ADF.Web.UI.WebControls\"", text);
         }
+
+        // The account a web application runs its local server connections as: its web.config's identity section,
+        // protected by the data protection provider, read back by the configuration system.
+        [Fact]
+        public void IdentityIsWrittenProtectedAndReadBack()
+        {
+            File.WriteAllText(Path.Combine(_folder, "Metabase.xml"), "<Metabase><Site Id=\"1\" Name=\"Web\" Host=\"localhost\" Port=\"8080\" Root=\"" + _folder +
+                "\"><VirtualDirectory Name=\"App\" Path=\"" + App + "\" /></Site></Metabase>");
+            Environment.SetEnvironmentVariable("METABASE_FOLDER", _folder);
+            Site site = new Site { Host = "localhost", Port = 8080, Path = "App", Name = "App" };
+            bool impersonate;
+            string userName, password, status;
+            try
+            {
+                Assert.True(WebConfigManager.Instance.SetIdentity(site, true, @"LOCAL\mapuser", "Map-Pass1", true, out status), status);
+                Assert.True(WebConfigManager.Instance.GetIdentity(site, out impersonate, out userName, out password, out status), status);
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("METABASE_FOLDER", null);
+            }
+
+            string text = File.ReadAllText(Path.Combine(App, "web.config"));
+            Assert.Contains("<identity configProtectionProvider=\"DataProtectionConfigurationProvider\">", text);
+            Assert.DoesNotContain("Map-Pass1", text);
+            Assert.Contains("<pages theme=\"Blue_Bridge\">", text);
+            Assert.True(impersonate);
+            Assert.Equal(@"LOCAL\mapuser", userName);
+            Assert.Equal("Map-Pass1", password);
+        }
     }
 
     // A web application's page read into the model and merged back. The page parser and merger make web controls with

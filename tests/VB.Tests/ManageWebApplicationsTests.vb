@@ -35,7 +35,7 @@ Public Class ManagerSiteFixture
             _started = True
         End If
 
-        For Each name As String In {"Sites.xml", "Metabase.xml", "ApplicationBuilder.xml", "Templates.xml"}
+        For Each name As String In {"Sites.xml", "Metabase.xml", "ApplicationBuilder.xml", "Templates.xml", "SiteBuilder.xml", "ServerConnectionInfo.xml"}
             _saved(name) = File.ReadAllText(Path.Combine(DataFolder, name))
         Next
         Dim sites As New StringBuilder()
