@@ -4,16 +4,6 @@ Imports OpenQA.Selenium
 ''' <summary>The arrows of the wizard's Layers and Tasks steps and the Tasks step's folders.</summary>
 Partial Public Class BrowserTests
 
-    ''' <summary>Starts a new application on port 8080 and adds the first map service on the Layers step.</summary>
-    Private Sub StartApplication(name As String)
-        OpenMenuItem("WebApplicationWizard", "TabsPanel")
-        WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys(name)
-        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
-        _driver.FindElement(By.Id("btnNext")).Click()
-        AddMapService()
-    End Sub
-
     ''' <summary>Clicks an arrow once the selection has enabled it.</summary>
     Private Sub ClickArrow(id As String)
         _wait.Until(Function(d) d.FindElement(By.Id(id)).GetCssValue("opacity") = "1")
@@ -22,7 +12,8 @@ Partial Public Class BrowserTests
 
     <Fact>
     Public Sub WizardMovesAMapServiceUp()
-        StartApplication("Harbor")
+        NameNewApplication("Harbor")
+        AddMapService()
         _driver.FindElement(By.Id("LinkButton1")).Click()
         DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=Folder][itemdisplayname=City]"))))
         DoubleClick(_wait.Until(Function(d) d.FindElement(By.CssSelector("div[itemType=MapResource][itemdisplayname=Streets]"))))
@@ -41,7 +32,8 @@ Partial Public Class BrowserTests
 
     <Fact>
     Public Sub WizardMovesATaskIntoANewFolder()
-        StartApplication("Marsh")
+        NameNewApplication("Marsh")
+        AddMapService()
         NextTo("SelectTasksStep")
         _driver.FindElement(By.Id("LinkButton1")).Click()
         _wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='AvailableTasks']//span[.='Search Attributes']"))).Click()

@@ -139,14 +139,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub WizardCreatesAnApplicationThroughItsSteps()
-        OpenMenuItem("WebApplicationWizard", "TabsPanel")
-        WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Parks")
-        ' the web site of the web server stand-in (the settings' default port may have been changed)
-        Dim port As IWebElement = _driver.FindElement(By.Id("txtPortNum"))
-        port.Clear()
-        port.SendKeys("8080")
-        _driver.FindElement(By.Id("btnNext")).Click()
+        NameNewApplication("Parks")
 
         AddMapService()
         NextTo("SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep", "LocalServersStep", "SummaryStep")
@@ -158,13 +151,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub WizardSetsACustomExtentOnThePreviewMap()
-        OpenMenuItem("WebApplicationWizard", "TabsPanel")
-        WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Coast")
-        Dim port As IWebElement = _driver.FindElement(By.Id("txtPortNum"))
-        port.Clear()
-        port.SendKeys("8080")
-        _driver.FindElement(By.Id("btnNext")).Click()
+        NameNewApplication("Coast")
         AddMapService()
 
         ' the World map (-180,-90,180,90) drawn 600x350 px, then zoomed in about its centre
@@ -203,6 +190,17 @@ Public Class BrowserTests
         OpenMenuItem("Settings", "txtPortNum")
         Assert.Equal("8086", _driver.FindElement(By.Id("txtPortNum")).GetAttribute("value"))
         Assert.Equal("gis.example.com", _driver.FindElement(By.Id("txtInternetHostName")).GetAttribute("value"))
+    End Sub
+
+    ''' <summary>Opens the wizard and names a new application on the web site of the web server stand-in (the settings'
+    ''' default host and port may have been changed).</summary>
+    Private Sub NameNewApplication(name As String)
+        OpenMenuItem("WebApplicationWizard", "TabsPanel")
+        WaitForStep("NewWebSiteStep", "txtSiteName")
+        _driver.FindElement(By.Id("txtSiteName")).SendKeys(name)
+        _driver.FindElement(By.Id("txtHostName")).SendKeys(Keys.Control & "a" & Keys.Null & "localhost")
+        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
+        _driver.FindElement(By.Id("btnNext")).Click()
     End Sub
 
     ''' <summary>Adds the services browser's first map service on the Layers step.</summary>
@@ -246,11 +244,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub WizardConfiguresATasksTitle()
-        OpenMenuItem("WebApplicationWizard", "TabsPanel")
-        WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Ponds")
-        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
-        _driver.FindElement(By.Id("btnNext")).Click()
+        NameNewApplication("Ponds")
         AddMapService()
         NextTo("SelectTasksStep")
         _driver.FindElement(By.Id("LinkButton1")).Click()

@@ -6,11 +6,7 @@ Partial Public Class BrowserTests
 
     <Fact>
     Public Sub LocalServersStepSetsTheAccountOfAnApplicationWithALocalService()
-        OpenMenuItem("WebApplicationWizard", "TabsPanel")
-        WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Wharf")
-        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
-        _driver.FindElement(By.Id("btnNext")).Click()
+        NameNewApplication("Wharf")
 
         ' a local server on this machine, and one of its services
         WaitForStep("SelectLayersStep", "lstPrimaryMapResources")
@@ -36,11 +32,7 @@ Partial Public Class BrowserTests
         Assert.DoesNotContain("Map-Pass1", config)
 
         ' the account is the next new application's
-        OpenMenuItem("WebApplicationWizard", "TabsPanel")
-        WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Ferry")
-        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
-        _driver.FindElement(By.Id("btnNext")).Click()
+        NameNewApplication("Ferry")
         AddMapService()
         NextTo("SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep", "LocalServersStep")
         _wait.Until(Function(d) Not d.FindElement(By.Id("lnkChange")).Displayed) ' no local service: no Change

@@ -7,13 +7,7 @@ Partial Public Class BrowserTests
 
     <Fact>
     Public Sub SupportingServicesAddAndDeleteAGeocodeServiceThatFinishWrites()
-        OpenMenuItem("WebApplicationWizard", "TabsPanel")
-        WaitForStep("NewWebSiteStep", "txtSiteName")
-        _driver.FindElement(By.Id("txtSiteName")).SendKeys("Marina")
-        ' the web site of the web server stand-in (the settings' default host and port may have been changed)
-        _driver.FindElement(By.Id("txtHostName")).SendKeys(Keys.Control & "a" & Keys.Null & "localhost")
-        _driver.FindElement(By.Id("txtPortNum")).SendKeys(Keys.Control & "a" & Keys.Null & "8080")
-        _driver.FindElement(By.Id("btnNext")).Click()
+        NameNewApplication("Marina")
         AddMapService()
         NextTo("SelectTasksStep")
         _driver.FindElement(By.Id("LinkButton3")).Click()
