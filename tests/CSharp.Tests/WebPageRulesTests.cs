@@ -78,15 +78,21 @@ namespace CSharp.Tests
             Assert.Equal("map", TagPrefixHelper.FindTagPrefixForTag("maps.controls", "MAPS, VERSION=1.0", prefixes.GetTagPrefixCollection()).Name);
         }
 
+        // The folder as the virtual directory App of the web server stand-in's site (METABASE_FOLDER, reset by the caller).
+        private Site SiteOfApp()
+        {
+            File.WriteAllText(Path.Combine(_folder, "Metabase.xml"), "<Metabase><Site Id=\"1\" Name=\"Web\" Host=\"localhost\" Port=\"8080\" Root=\"" + _folder +
+                "\"><VirtualDirectory Name=\"App\" Path=\"" + App + "\" /></Site></Metabase>");
+            Environment.SetEnvironmentVariable("METABASE_FOLDER", _folder);
+            return new Site { Host = "localhost", Port = 8080, Path = "App", Name = "App" };
+        }
+
         // A web application's web.config, found through the web server's virtual directory of the site: app settings
         // are added or replaced and a tag prefix is registered once, the rest of the file staying as it was.
         [Fact]
         public void WebConfigEditsChangeOnlyWhatTheyName()
         {
-            File.WriteAllText(Path.Combine(_folder, "Metabase.xml"), "<Metabase><Site Id=\"1\" Name=\"Web\" Host=\"localhost\" Port=\"8080\" Root=\"" + _folder +
-                "\"><VirtualDirectory Name=\"App\" Path=\"" + App + "\" /></Site></Metabase>");
-            Environment.SetEnvironmentVariable("METABASE_FOLDER", _folder);
-            Site site = new Site { Host = "localhost", Port = 8080, Path = "App", Name = "App" };
+            Site site = SiteOfApp();
             string webConfig = Path.Combine(App, "web.config");
             try
             {
@@ -114,10 +120,7 @@ namespace CSharp.Tests
         [Fact]
         public void IdentityIsWrittenProtectedAndReadBack()
         {
-            File.WriteAllText(Path.Combine(_folder, "Metabase.xml"), "<Metabase><Site Id=\"1\" Name=\"Web\" Host=\"localhost\" Port=\"8080\" Root=\"" + _folder +
-                "\"><VirtualDirectory Name=\"App\" Path=\"" + App + "\" /></Site></Metabase>");
-            Environment.SetEnvironmentVariable("METABASE_FOLDER", _folder);
-            Site site = new Site { Host = "localhost", Port = 8080, Path = "App", Name = "App" };
+            Site site = SiteOfApp();
             bool impersonate;
             string userName, password, status;
             try

@@ -35,11 +35,7 @@ Partial Public Class BrowserTests
         NameNewApplication("Marsh")
         AddMapService()
         NextTo("SelectTasksStep")
-        _driver.FindElement(By.Id("LinkButton1")).Click()
-        _wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='AvailableTasks']//span[.='Search Attributes']"))).Click()
-        _wait.Until(Function(d) d.FindElement(By.Id("btnAvailableTasksOk")).Enabled)
-        _driver.FindElement(By.Id("btnAvailableTasksOk")).Click()
-        _wait.Until(Function(d) d.FindElement(By.Id("SelectedTasks")).Text = "Search Attributes")
+        AddSearchAttributesTask()
         _driver.FindElement(By.Id("btnAddFolder")).Click()
         ' the new folder's name typed in place
         DoubleClick(_wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='SelectedTasks']//span[.='New Folder']"))))

@@ -212,6 +212,15 @@ Public Class BrowserTests
         _wait.Until(Function(d) d.FindElements(By.CssSelector("#lstPrimaryMapResources option")).Count = 2)
     End Sub
 
+    ''' <summary>Adds the task Search Attributes on the Tasks step.</summary>
+    Private Sub AddSearchAttributesTask()
+        _driver.FindElement(By.Id("LinkButton1")).Click()
+        _wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='AvailableTasks']//span[.='Search Attributes']"))).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("btnAvailableTasksOk")).Enabled)
+        _driver.FindElement(By.Id("btnAvailableTasksOk")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("SelectedTasks")).Text = "Search Attributes")
+    End Sub
+
     ''' <summary>Next through the steps; with no step left, Finish and back to the list of applications.</summary>
     Private Sub NextTo(ParamArray stepPages As String())
         For Each stepPage As String In stepPages
@@ -247,11 +256,7 @@ Public Class BrowserTests
         NameNewApplication("Ponds")
         AddMapService()
         NextTo("SelectTasksStep")
-        _driver.FindElement(By.Id("LinkButton1")).Click()
-        _wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='AvailableTasks']//span[.='Search Attributes']"))).Click()
-        _wait.Until(Function(d) d.FindElement(By.Id("btnAvailableTasksOk")).Enabled)
-        _driver.FindElement(By.Id("btnAvailableTasksOk")).Click()
-        _wait.Until(Function(d) d.FindElement(By.Id("SelectedTasks")).Text = "Search Attributes")
+        AddSearchAttributesTask()
         _driver.FindElement(By.Id("btnConfigure")).Click()
         Dim title As IWebElement = _wait.Until(Function(d) d.FindElement(By.Id("taskConfigurator_title")))
         _wait.Until(Function(d) title.Displayed)
