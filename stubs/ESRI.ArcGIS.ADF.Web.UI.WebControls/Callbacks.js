@@ -36,7 +36,8 @@ function Map_setExtent(id, minX, minY, maxX, maxY) {
 
 // TreeViewPlus (TreeViewPlus.cs renders it): a click on a node's text selects it or, by its click behaviour,
 // opens or closes it; a click on its image opens or closes it. The tree's callback (data-callback) tells
-// the server, whose reply comes to processCallbackResult.
+// the server, whose reply comes to processCallbackResult. The selected node's text is marked.
+document.head.appendChild(document.createElement('style')).textContent = '[data-callback] li.selected > span { background: #dde7f3; }';
 document.addEventListener('click', function(e) {
     var target = e.target, node = target.parentNode;
     if (!node || node.tagName != 'LI' || !node.hasAttribute('data-click') || (target.tagName != 'SPAN' && target.tagName != 'IMG')) return;

@@ -88,7 +88,7 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
     /// <summary>
     /// Definer of a data source of the GIS server stand-in (ESRI.ArcGIS.ADF.Web.DataSources.ArcGISServer.GISDataSource or
     /// the subclass registered for its type): the url of the server's services (a local server's host name) and an optional
-    /// identity. It renders a box for each and two buttons; its callback argument
+    /// identity. It renders a labelled box for each and two buttons; its callback argument
     /// "EventArg=define&amp;definition=..&amp;user=..&amp;password=..&amp;domain=.." (values URI-encoded) completes the definition, "EventArg=cancel" cancels it.
     /// </summary>
     public class GISServerDefiner : DataSourceDefinerWeb
@@ -114,9 +114,12 @@ namespace ESRI.ArcGIS.ADF.Web.UI.WebControls
         {
             string send = "var argument='EventArg={0}'{1};var context=null;" + CallbackFunctionString + ";return false;";
             string fields = string.Empty;
-            foreach (string field in new string[] { "definition", "user", "password", "domain" })
+            string[] labels = { DataSourceType == "ArcGIS Server Local" ? "Host name" : "Server URL", "User", "Password", "Domain" };
+            string[] names = { "definition", "user", "password", "domain" };
+            for (int i = 0; i < names.Length; i++)
             {
-                writer.Write("<input type=\"{0}\" id=\"{1}_{2}\" />", field == "password" ? "password" : "text", ClientID, field);
+                string field = names[i];
+                writer.Write("<div><label>{3}<br /><input type=\"{0}\" id=\"{1}_{2}\" style=\"width:95%\" /></label></div>", field == "password" ? "password" : "text", ClientID, field, labels[i]);
                 fields += string.Format("+'&{0}='+encodeURIComponent(document.getElementById('{1}_{0}').value)", field, ClientID);
             }
             writer.Write("<input type=\"button\" value=\"OK\" onclick=\"{0}\" />", System.Web.HttpUtility.HtmlAttributeEncode(string.Format(send, "define", fields)));

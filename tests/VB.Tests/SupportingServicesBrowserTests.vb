@@ -27,11 +27,21 @@ Partial Public Class BrowserTests
         _driver.FindElement(By.Id("cmdAddService")).Click()
         DoubleClick(addresses)
         _wait.Until(Function(d) d.FindElement(By.Id("SelectedServicesTree")).Text = "Addresses")
+        ' its settings show Show all candidates: False for a new service, True once chosen and the service selected again
+        Dim showsAll = Function(shown As String) As Boolean
+                           _driver.FindElement(By.XPath("//*[@id='SelectedServicesTree']//span[.='Addresses']")).Click()
+                           Return _driver.FindElements(By.CssSelector("#ddlShowAll option:checked")).Any(Function(o) o.Text = shown)
+                       End Function
+        _wait.Until(Function(d) showsAll("False"))
+        _driver.FindElement(By.Id("rbGeocodeCustomSettings")).Click()
+        _driver.FindElement(By.CssSelector("#ddlShowAll option:nth-child(2)")).Click()
+        _wait.Until(Function(d) showsAll("True"))
         _driver.FindElement(By.Id("btnSelectedTasksOk")).Click()
         NextTo()
 
         Dim page As String = File.ReadAllText(Path.Combine(_site.AppsFolder, "Marina", "default.aspx"))
         Assert.Single(Regex.Matches(page, "<esri:GeocodeResourceItem "))
         Assert.Matches("<esri:GeocodeResourceItem [^>]*Name=""Addresses""[^>]*ResourceDefinition=City%2FAddresses%2FGeocodeServer", page)
+        Assert.Matches("<esri:GeocodeResourceItem [^>]*ShowAllCandidates=""True""", page)
     End Sub
 End Class

@@ -163,7 +163,7 @@ function ShowGeocodeServiceDetails(useDefault, minCandidateScore, minMatchScore,
     $get('rbGeocodeCustomSettings').checked = !useDefault;
     $get('txtMinCandidateScore').value = minCandidateScore;
     $get('txtMinMatchScore').value = minMatchScore;
-    $get('ddlShowAll').value = String(showAllCandidates);
+    $get('ddlShowAll').selectedIndex = showAllCandidates ? 1 : 0; // items: False, True
     _enableGeocodeSettings(!useDefault);
 }
 
