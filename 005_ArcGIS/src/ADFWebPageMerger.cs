@@ -933,6 +933,7 @@ public abstract class ADFWebPageMerger
         {
             XmlNode navNode = GetWebControlNodeinXmlDocument("Navigation", xDoc, nmsmgr,
                 esriTagPrefix, esriNamespace, 0, false);
+            if (navNode == null) return;
             
             // Get DisplayCharacter subnode
             XmlNode dcNode = null;
