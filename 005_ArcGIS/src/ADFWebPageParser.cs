@@ -273,7 +273,7 @@ public abstract class ADFWebPageParser
         {
         Toolbar newToolbar = GetControlFromXmlDocument("Toolbar", xDoc, nmsmgr, esriTagPrefix, tagPrefixes, 0, setProperties) as Toolbar;
         XmlNode tbNode = xDoc.SelectSingleNode(string.Format("//{0}:Toolbar", esriTagPrefix), nmsmgr);
-        if (tbNode == null) return (newToolbar);
+        if (tbNode == null || newToolbar == null) return (newToolbar);
         XmlNode itemsNode = null;
         XmlNode buddyItemsNode = null;
         foreach (XmlNode node in tbNode.ChildNodes)
