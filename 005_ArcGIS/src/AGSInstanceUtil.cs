@@ -351,6 +351,8 @@ public class AGSInstanceUtil
     private static string ReplaceLocalhostInUrl(string url)
     {
         int srcIndx = url.IndexOf("localhost", StringComparison.InvariantCultureIgnoreCase);
+        if (srcIndx < 0)
+            return url;
         string part1 = url.Substring(0, srcIndx);
         string part2 = url.Substring(srcIndx + 9);
 
