@@ -84,6 +84,7 @@ public class ActionCollection : IXmlSerializable, ISerializable
             catch (Exception ex)
             {
                 message = string.IsNullOrEmpty(message) ? ex.Message : ex.Message + " " + message;
+                return false;
             }
             finally
             {
