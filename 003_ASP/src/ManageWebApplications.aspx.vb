@@ -751,6 +751,7 @@ Partial Class Applications_ManageWebApplications
                         errorMessage = String.Empty
 
                         ApplicationMigration.UpgradeApplication(existingSite, physicalPath, templatePath, errorMessage)
+                        If Not String.IsNullOrEmpty(errorMessage) Then Throw New Exception(errorMessage)
 
                         ' When security is being applied, the upgrade dialog is cleared and the
                         ' permissions dialog opens in the same script.

@@ -77,6 +77,7 @@ public abstract class ApplicationMigration {
 
         #region 92 to 93
         appCodeImplementation.CopyWebsiteContentFiles(webSitePhysicalPath, templatePhysicalPath, out errorText);
+        migrateText = errorText;
         #endregion
         if (!System.IO.Directory.Exists(webSitePhysicalPath + "\\App_Data"))
             System.IO.Directory.CreateDirectory(webSitePhysicalPath + "\\App_Data");
