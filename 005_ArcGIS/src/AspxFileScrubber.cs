@@ -57,6 +57,11 @@ public abstract class AspxFileScrubber
                     startTagReplacementValue = @"<esriComment><![CDATA[";
                     endTagReplacementValue = @"]]></esriComment>";
                     break;
+
+                default: //Other server blocks are kept whole in a CDATA section
+                    startTagReplacementValue = @"<![CDATA[<%" + operation;
+                    endTagReplacementValue = @"%>]]>";
+                    break;
             }
 
             //Scrub the opening tag.
@@ -102,7 +107,7 @@ public abstract class AspxFileScrubber
             result = head + startTagReplacementValue + tagExpression + endTagReplacementValue + tail;
 
             //Reset the serverSideTagIndex to a value that will allow us to continue running
-            serverSideTagIndex += length;
+            serverSideTagIndex = result.Length - tail.Length - 1;
         }
 
         return result;
@@ -115,6 +120,7 @@ public abstract class AspxFileScrubber
         webformText = webformText.Replace(@"<esriDataBindindExpression><![CDATA[", @"<%#");
         webformText = webformText.Replace(@"<esriDataEvalExpression><![CDATA[", @"<%=");
         webformText = webformText.Replace(@"[esriExpression]", @"<%$");
+        webformText = webformText.Replace(@"<![CDATA[<%", @"<%");
         webformText = webformText.Replace(@"<esriMapElementComment>", @"MAP_ELEMENT_COMMENT");
         webformText = webformText.Replace(@"</esriMapElementComment>", string.Empty);
         webformText = webformText.Replace(@"<esriComment><![CDATA[", @"<%-");
@@ -125,6 +131,7 @@ public abstract class AspxFileScrubber
 
         //This value is only used for [esriExpression][/esriExpression] tags.
         webformText = webformText.Replace(@"[/esriExpression]", @"%>");
+        webformText = webformText.Replace(@"%>]]>", @"%>");
 
         //These two values are only used for <esriComment></esriComment> tags.
         webformText = webformText.Replace(@"]]></esriComment>", @"%>");

@@ -42,13 +42,13 @@ namespace CSharp.Tests
     // web.config.
     public class WebPageRulesTests : WebApplicationFolder
     {
-        // Server code in the form becomes XML elements and comes back as written: bindings, evaluations, expressions,
+        // Server code in the form becomes XML and comes back as written: code blocks, bindings, evaluations, expressions,
         // comments and commented map elements.
         [Fact]
         public void ServerCodeInTheFormSurvivesTheXmlForm()
         {
             string form = "<form id=\"f\" runat=\"server\"><asp:Label ID=\"a\" runat=\"server\" Text=\"<%$ Resources:Site, Title %>\" />" +
-                "<%# Eval(\"Name\") %><%= DateTime.Now %><%-- a note --%>" +
+                "<% if (true) { %><%# Eval(\"Name\") %><% } %><%= DateTime.Now %><%-- a note --%>" +
                 "<%--MAP_ELEMENT_COMMENT<esri:Toc ID=\"Toc1\" runat=\"server\" />--%></form>";
 
             string xml = AspxFileScrubber.ScrubWebFormText(form);
