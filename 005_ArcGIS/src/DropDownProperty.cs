@@ -95,7 +95,7 @@ public class DropDownProperty : Property
             int total = this.DropDownOptions.Length;
             foreach (string s in this.DropDownOptions)
             {
-                sb.AppendFormat("\"{0}\"", s);
+                sb.Append(serializer.Serialize(s));
                 if (i != total - 1)
                 {
                     sb.Append(",");
