@@ -261,19 +261,19 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
                 try
                 {
                     int i = 0;
-                    foreach (var mrm in _mapResourceManagers)
+                    foreach (var mrm in MapResourceManagers)
                     {
                         mrm.CacheInApplicationState = value;
-                        if (!_setProperties.HasADFWebControlPropertyBeenSet(mrm.GetType(), i, "CacheInApplicationState"))
-                            _setProperties.AddADFWebControlProperty(mrm.GetType(), i, "CacheInApplicationState");
+                        if (!SetProperties.HasADFWebControlPropertyBeenSet(mrm.GetType(), i, "CacheInApplicationState"))
+                            SetProperties.AddADFWebControlProperty(mrm.GetType(), i, "CacheInApplicationState");
                         i++;
                     }
-                    _geoprocessingResourceManager.CacheInApplicationState = value;
-                    if (!_setProperties.HasADFWebControlPropertyBeenSet(_geoprocessingResourceManager.GetType(), 0, "CacheInApplicationState"))
-                        _setProperties.AddADFWebControlProperty(_geoprocessingResourceManager.GetType(), 0, "CacheInApplicationState");
-                    _geocodeResourceManager.CacheInApplicationState = value;
-                    if (!_setProperties.HasADFWebControlPropertyBeenSet(_geocodeResourceManager.GetType(), 0, "CacheInApplicationState"))
-                        _setProperties.AddADFWebControlProperty(_geocodeResourceManager.GetType(), 0, "CacheInApplicationState");
+                    GeoprocessingResourceManager.CacheInApplicationState = value;
+                    if (!SetProperties.HasADFWebControlPropertyBeenSet(GeoprocessingResourceManager.GetType(), 0, "CacheInApplicationState"))
+                        SetProperties.AddADFWebControlProperty(GeoprocessingResourceManager.GetType(), 0, "CacheInApplicationState");
+                    GeocodeResourceManager.CacheInApplicationState = value;
+                    if (!SetProperties.HasADFWebControlPropertyBeenSet(GeocodeResourceManager.GetType(), 0, "CacheInApplicationState"))
+                        SetProperties.AddADFWebControlProperty(GeocodeResourceManager.GetType(), 0, "CacheInApplicationState");
                 }
                 catch
                 { }
