@@ -31,8 +31,8 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
                     {
                         int indexOfBackSlash = oneDirectoryFullNameOnSource.LastIndexOfAny(new char[] { '\\', '/' });
                         String directoryName = oneDirectoryFullNameOnSource.Substring(indexOfBackSlash + 1) + "\\";
-                        System.IO.Directory.CreateDirectory(destDir + directoryName);
-                        CopyDirectoryContents(oneDirectoryFullNameOnSource, destDir + directoryName, true, overwriteFiles);
+                        System.IO.Directory.CreateDirectory(System.IO.Path.Combine(destDir, directoryName));
+                        CopyDirectoryContents(oneDirectoryFullNameOnSource, System.IO.Path.Combine(destDir, directoryName), true, overwriteFiles);
                     }
                 }
             }
