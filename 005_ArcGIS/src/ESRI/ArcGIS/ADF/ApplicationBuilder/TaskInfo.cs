@@ -280,6 +280,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
         {
             TaskInfo t = new TaskInfo(_name, _type);
             t.TagPrefix = this.TagPrefix;
+            t.DisplayName = this.DisplayName;
             t.Path = this.Path;
             t.Title = this.Title;
             t.Tag = this.Tag;
