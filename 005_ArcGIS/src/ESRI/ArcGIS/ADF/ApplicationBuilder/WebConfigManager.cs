@@ -230,7 +230,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
                 }
                 config.Save();
             }
-            catch { }
+            catch (Exception ex) { throw new ApplicationException(ex.Message); }
         }
 
         private bool RemoveRuleForPrincipal(ISite website, string principal, bool descendantsOnly)
@@ -539,7 +539,9 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
 
             if (!smtpInfo.Enabled)
             {
-                config.SectionGroups.Remove("system.net");
+                ConfigurationSectionGroup mailGroup = config.GetSectionGroup("system.net/mailSettings");
+                if (mailGroup != null)
+                    mailGroup.Sections.Remove("smtp");
                 config.Save(ConfigurationSaveMode.Modified);
                 return true;
             }
@@ -872,7 +874,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
                 string siteId = IISHelper.GetSiteIdentifier(site.Host, strPort, out defWeb);
                 config = WebConfigurationManager.OpenWebConfiguration(sPath, siteId, null, site.Host);
             }
-            catch (UnauthorizedAccessException) { try { config = WebConfigurationManager.OpenWebConfiguration(sPath); } catch (Exception ex) { throw new ApplicationException(ex.Message); } }
+            catch (UnauthorizedAccessException uae) { if (isRemote) throw new ApplicationException(uae.Message); try { config = WebConfigurationManager.OpenWebConfiguration(sPath); } catch (Exception ex) { throw new ApplicationException(ex.Message); } }
             catch (Exception ex) { throw new ApplicationException(ex.Message); }
             finally { WindowsVistaImpersonation.UndoImpersonation(); }
             return config;
@@ -929,6 +931,8 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
 
         private bool SaveLocation(ConfigurationLocationCollection locations, ISite site, List<AuthorizationRule> rules)
         {
+            if (!string.IsNullOrEmpty(site.Name) && site.Path.Contains(AGSInstanceUtil.GetServicesVirtualPath()) && FindLocation(site) == null)
+                return false;
             Configuration config = GetWebConfiguration(site);
             SaveRules(config, rules);
             return true;
@@ -998,8 +1002,8 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
                 }
                 if (childNode.Attributes["path"].Value == path)
                 {
-                    locationNode = childNode.CloneNode(false);
-                    node.RemoveChild(childNode);
+                    locationNode = childNode;
+                    break;
                 }
             }
             if (locationNode == null)
