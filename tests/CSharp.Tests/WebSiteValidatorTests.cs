@@ -114,5 +114,21 @@ namespace CSharp.Tests
             Assert.False(Directory.Exists(Path.Combine(_folder, "WebApps", "Lakes")));
             Assert.True(validator.ValidateSiteName(NewSite("Lakes"), out status), status);
         }
+
+        // A rename whose copy of the folder fails keeps the old virtual directory.
+        [Fact]
+        public void AFailedRenameKeepsTheOldVirtualDirectory()
+        {
+            IWebSiteValidator validator = (IWebSiteValidator)_builder;
+            IWebServerManager manager = (IWebServerManager)_builder;
+            string status, path;
+
+            Assert.True(manager.CreateNewSite(NewSite("Rivers"), out status), status);
+            Directory.Delete(Path.Combine(_folder, "WebApps", "Rivers"));
+
+            Assert.False(manager.RenameSite(NewSite("Rivers"), "Rivers", "Streams", out path, out status));
+            Assert.False(validator.CanSiteBeEdited(NewSite("Rivers"), out status, out path));
+            Assert.Equal("Physical Directory has been deleted", status);
+        }
     }
 }

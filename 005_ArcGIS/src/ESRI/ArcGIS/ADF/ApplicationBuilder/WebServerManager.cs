@@ -290,11 +290,6 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
             if (!IISHelper.CreateVirtualDirectory(iisLocation + "/Root", newSiteName,out status))
 				return false;
 
-			if (deleteOldSite)
-			{
-                if (!IISHelper.DeleteVirtualDirectory(iisLocation + "/Root", oldSiteName,out status))
-					return false;
-			}
             if (!oldSitePath.EndsWith("\\"))
                 oldSitePath += "\\";
 
@@ -313,6 +308,8 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
             
 			if (deleteOldSite)
 			{
+                if (!IISHelper.DeleteVirtualDirectory(iisLocation + "/Root", oldSiteName,out status))
+					return false;
 				try
 				{
 					Directory.Delete(oldSitePath,true);
