@@ -12,6 +12,7 @@ namespace ESRI.ArcGIS.ADF.Manager
         {
             context.PreRequestHandlerExecute += new EventHandler(Application_PreRequestHandlerExecute);
             context.PostRequestHandlerExecute += new EventHandler(Application_PostRequestHandlerExecute);
+            context.EndRequest += new EventHandler(Application_PostRequestHandlerExecute);
         }
 
         public void Dispose()
@@ -63,6 +64,7 @@ namespace ESRI.ArcGIS.ADF.Manager
             if (impersonation != null && impersonation.IsImpersonating)
             {
                 impersonation.UndoImpersonation();
+                context.Items.Remove(Key_Impersonation);
             }
         }
         #endregion
