@@ -61,6 +61,18 @@ Public Class SitePagesTests
         Assert.Equal(HttpStatusCode.Found, reply.Status)
         Assert.EndsWith("/Default.aspx", reply.Location)
         Assert.True(SignedIn(cookies))
+
+        ' a user of no domain signs in with the plain account name
+        Dim usersFile As String = Path.Combine(_site.DataFolder, "users.txt")
+        Dim users As String = File.ReadAllText(usersFile)
+        Try
+            File.WriteAllText(usersFile, users.TrimEnd() & vbLf & "plain:Secret2" & vbLf)
+            cookies = New CookieContainer()
+            SignIn(cookies, "plain", "Secret2")
+            Assert.True(SignedIn(cookies))
+        Finally
+            File.WriteAllText(usersFile, users)
+        End Try
     End Sub
 
     <Fact>

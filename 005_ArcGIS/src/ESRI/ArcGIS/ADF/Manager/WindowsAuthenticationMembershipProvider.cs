@@ -323,7 +323,7 @@ namespace ESRI.ArcGIS.ADF.Manager
             bool success;
 
             string domain = string.Empty;
-            string user = string.Empty;
+            string user = userName;
 
             int ixSlash = userName.IndexOf('\\');
             if (ixSlash > -1)
