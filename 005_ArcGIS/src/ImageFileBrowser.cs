@@ -301,9 +301,9 @@ using Image = System.Web.UI.WebControls.Image;
             NameValueCollection nvc = CallbackUtility.ParseStringIntoNameValueCollection(CallbackEventArgument);
 
             string eventArg = nvc["EventArg"];
-            string fileName = nvc["fileName"];
-            string directoryPath = nvc["directoryPath"];
-            string imagesSubFolder = nvc["imagesSubFolder"];
+            string fileName = Path.GetFileName(nvc["fileName"]);
+            string directoryPath = this.DirectoryPath;
+            string imagesSubFolder = this.ImagesSubFolder;
             string imgClientID = nvc["imgClientID"];
 
             CallbackResult cr;

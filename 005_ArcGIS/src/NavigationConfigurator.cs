@@ -173,6 +173,7 @@ public class NavigationConfigurator : ESRI.ArcGIS.ADF.Web.UI.WebControls.Composi
         imgFileBrowser = new ImageFileBrowser();
         imgFileBrowser.ID = "imageFileBrowser";
         Controls.Add(imgFileBrowser);
+        SetImageFileBrowserProperties();
 
         displayCharacterConfigurator = new DisplayCharacterConfigurator();
         Controls.Add(displayCharacterConfigurator);
@@ -209,9 +210,9 @@ public class NavigationConfigurator : ESRI.ArcGIS.ADF.Web.UI.WebControls.Composi
                 break;
             case "displayImageChanged":
                 string displayImageUrl = param["displayImageUrl"];
-                string directoryPath = param["directoryPath"];
-                string imagesSubFolder = param["imagesSubFolder"];
-                string fileName = param["fileName"];
+                string directoryPath = this.NavigationImagesDirectoryPath;
+                string imagesSubFolder = this.ImagesFolderName;
+                string fileName = System.IO.Path.GetFileName(param["fileName"]);
                 string mimeUrl = ImageFileBrowser.GetMimeUrlForImageFile(directoryPath, imagesSubFolder, fileName);
                 if (!string.IsNullOrEmpty(mimeUrl))
                     CallbackResults.Add(CallbackResult.CreateSetImageSource(previewImage.ClientID, mimeUrl));
