@@ -111,7 +111,7 @@ public abstract class ManagerApplication
                 }
                 else
                 {
-                    modProvider = Activator.CreateInstance(moduleAssembly, moduleProvider) as IManagerModuleProvider;
+                    modProvider = Activator.CreateInstance(moduleAssembly, moduleProvider).Unwrap() as IManagerModuleProvider;
                 }
 
                 managerModules.Add(modProvider.GetManagerModule(moduleId, modulePath));
@@ -204,7 +204,7 @@ public abstract class ManagerApplication
         }
         else
         {
-            modProvider = Activator.CreateInstance(moduleAssembly, moduleProvider) as IManagerModuleProvider;
+            modProvider = Activator.CreateInstance(moduleAssembly, moduleProvider).Unwrap() as IManagerModuleProvider;
         }
 
         return modProvider;
