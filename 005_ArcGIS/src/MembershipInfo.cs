@@ -48,8 +48,11 @@ using System.Collections.Generic;
             IsEnabled = Convert.ToBoolean(dict["IsEnabled"]);
             IsSql = Convert.ToBoolean(dict["IsSql"]);
             UseExistingCatalog = Convert.ToBoolean(dict["UseExistingCatalog"]);
-            this.ConnectionStringInfo = new ConnectionStringInfo(dict["ConnectionStringInfo"] as Dictionary<string, object>);
-            this.ConnectionStringInfo.Name = "AgsUserStore";
+            if (dict.ContainsKey("ConnectionStringInfo"))
+            {
+                this.ConnectionStringInfo = new ConnectionStringInfo(dict["ConnectionStringInfo"] as Dictionary<string, object>);
+                this.ConnectionStringInfo.Name = "AgsUserStore";
+            }
 
         }
 

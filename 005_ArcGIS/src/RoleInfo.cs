@@ -56,8 +56,11 @@ public class RoleInfo
         UseExistingCatalog = Convert.ToBoolean(dict["UseExistingCatalog"]);
         AddBuiltInRoles = Convert.ToBoolean(dict["AddBuiltInRoles"]);
 
-        this.ConnectionStringInfo = new ConnectionStringInfo(dict["ConnectionStringInfo"] as Dictionary<string, object>);
-        this.ConnectionStringInfo.Name = "AgsRoleStore";
+        if (dict.ContainsKey("ConnectionStringInfo"))
+        {
+            this.ConnectionStringInfo = new ConnectionStringInfo(dict["ConnectionStringInfo"] as Dictionary<string, object>);
+            this.ConnectionStringInfo.Name = "AgsRoleStore";
+        }
     }
 
     /// <summary>
