@@ -71,8 +71,8 @@ using System.Text;
                 }
             }
             sb.Append("]");
-            sb.AppendFormat(",\"PropertyID\":\"{0}\"", _propertyID);
-            sb.AppendFormat(",\"label\":\"{0}\"", label);
+            sb.AppendFormat(",\"PropertyID\":\"{0}\"", Utility.MakeStringJavascriptSafe(_propertyID));
+            sb.AppendFormat(",\"label\":\"{0}\"", Utility.MakeStringJavascriptSafe(label));
             sb.Append(",\"subproperties\":[");
 
             if (subProperties != null)
