@@ -1558,9 +1558,11 @@ public class ServicesBrowser : CompositeControl
         if (dsInfo != null)
         {
             bool deleteNode = false;
+            int matchingIndex = -1;
             TreeViewPlusNode textMatchingNode = null;
             foreach (TreeViewPlusNode current in internalTree.Nodes)
             {
+                matchingIndex++;
                 if (current.Text.CompareTo(dsNode.Text) == 0)
                 {
                     deleteNode = true;
@@ -1584,7 +1586,7 @@ public class ServicesBrowser : CompositeControl
             foreach (TreeViewPlusNode n in explorer.Nodes)
                 n.Nodes.Clear();
 
-            string indexOfNode = explorer.Nodes.Count.ToString();
+            string indexOfNode = deleteNode ? matchingIndex.ToString() : explorer.Nodes.Count.ToString();
             if (!deleteNode)
             {
                 if (onDataSourceAdd != null)
