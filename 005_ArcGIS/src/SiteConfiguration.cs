@@ -57,6 +57,7 @@ public class SiteConfiguration
         }
         catch
         {
+            throw;
         }
     }
 
