@@ -91,7 +91,8 @@ public class TagPrefixCollection : IXmlSerializable, ISerializable
         TagPrefix ret = null;
         foreach (TagPrefix tfx in _tagPrefixes)
         {
-            if (string.Compare(tfx.Namespace, nameSpace, true) == 0)
+            if (string.Compare(tfx.Namespace, nameSpace, true) == 0 &&
+                string.Compare((tfx.Assembly ?? string.Empty).Split(',')[0].Trim(), assembly.Split(',')[0].Trim(), true) == 0)
             {
                 ret = tfx;
                 break;
@@ -131,6 +132,11 @@ public class TagPrefixCollection : IXmlSerializable, ISerializable
     public void ReadXml(XmlReader reader)
     {
         _tagPrefixes = new List<TagPrefix>();
+        if (reader.IsEmptyElement)
+        {
+            reader.Read();
+            return;
+        }
         while (reader.Read())
         {
             if (reader.NodeType == XmlNodeType.EndElement)
