@@ -37,20 +37,22 @@ public class ThemeLocalizer
         if (userLanguages != null && userLanguages.Length > 0)
             locale = userLanguages[0];
         if (string.IsNullOrEmpty(locale)) locale = LocaleUtility.DefaultLocale;
-        locale = locale.ToLower();
+        locale = locale.Split(';')[0].ToLower();
+        foreach (char c in locale)
+        {
+            if (!char.IsLetterOrDigit(c) && c != '-') { locale = LocaleUtility.DefaultLocale.ToLower(); break; }
+        }
 
         string theme = null;
         while (theme == null)
         {
             // Thread safe check for the existence of a Theme for the specified browser language
-            if (!_locales.ContainsKey(locale))
+            lock (typeof(ThemeLocalizer))
             {
-                lock (typeof(ThemeLocalizer))
-                {
-                    if (!_locales.ContainsKey(locale)) loadTheme(locale);
-                }
+                if (!_locales.ContainsKey(locale)) loadTheme(locale);
+                theme = _locales[locale];
+                if (theme == null) _locales.Remove(locale);
             }
-            theme = _locales[locale];
             if (theme == null) locale = LocaleUtility.GetParentLocale(locale);
         }
 

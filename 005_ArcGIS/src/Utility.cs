@@ -170,6 +170,10 @@ public static class Utility
         string[] userLanguages = HttpContext.Current.Request.UserLanguages;
         string locale = (userLanguages != null && userLanguages.Length > 0) ? userLanguages[0] : null;
         locale = string.IsNullOrEmpty(locale) ? LocaleUtility.DefaultLocale : locale.Split(';')[0].ToLower();
+        foreach (char c in locale)
+        {
+            if (!char.IsLetterOrDigit(c) && c != '-') { locale = LocaleUtility.DefaultLocale; break; }
+        }
 
         while (!locale.Equals(LocaleUtility.DefaultLocale))
         {
