@@ -215,11 +215,11 @@ public abstract class WebConfigHelper
         {
             // create aspnet membership DB;
             WebConfigHelper.remoteWebConfigManager.CreateNewDB(settings.MembershipSettings.ConnectionStringInfo, System.Web.Management.SqlFeatures.Membership);
-            retVal = WebConfigHelper.remoteWebConfigManager.SetDefaultMembershipProvider(site, settings.MembershipSettings.Name, settings.MembershipSettings.ConnectionStringInfo.Name, settings.MembershipSettings.ConnectionStringInfo.ConnectionString);
+            retVal &= WebConfigHelper.remoteWebConfigManager.SetDefaultMembershipProvider(site, settings.MembershipSettings.Name, settings.MembershipSettings.ConnectionStringInfo.Name, settings.MembershipSettings.ConnectionStringInfo.ConnectionString);
         }
         else
         {
-            retVal = WebConfigHelper.remoteWebConfigManager.SetDefaultMembershipProvider(site, settings.MembershipSettings.Name, "", "");
+            retVal &= WebConfigHelper.remoteWebConfigManager.SetDefaultMembershipProvider(site, settings.MembershipSettings.Name, "", "");
         }
 
         if (settings.RoleSettings.IsEnabled)
@@ -228,14 +228,14 @@ public abstract class WebConfigHelper
             {
                 // create aspnet roles DB;
                 WebConfigHelper.remoteWebConfigManager.CreateNewDB(settings.RoleSettings.ConnectionStringInfo, System.Web.Management.SqlFeatures.RoleManager);
-                retVal = WebConfigHelper.remoteWebConfigManager.SetDefaultRoleProvider(site, settings.RoleSettings.Name, settings.RoleSettings.ConnectionStringInfo.Name, settings.RoleSettings.ConnectionStringInfo.ConnectionString);
+                retVal &= WebConfigHelper.remoteWebConfigManager.SetDefaultRoleProvider(site, settings.RoleSettings.Name, settings.RoleSettings.ConnectionStringInfo.Name, settings.RoleSettings.ConnectionStringInfo.ConnectionString);
             }
             else
-                retVal = WebConfigHelper.remoteWebConfigManager.SetDefaultRoleProvider(site, settings.RoleSettings.Name, "", "");
+                retVal &= WebConfigHelper.remoteWebConfigManager.SetDefaultRoleProvider(site, settings.RoleSettings.Name, "", "");
         }
 
         // write SMTP settings
-        retVal = WebConfigHelper.remoteWebConfigManager.SetSmtpSettings(site, settings.SmtpSettings);
+        retVal &= WebConfigHelper.remoteWebConfigManager.SetSmtpSettings(site, settings.SmtpSettings);
 
         return retVal;
     }
