@@ -249,7 +249,7 @@ public class WebConfigManager : IWebConfigManager
             }
             config.Save();
         }
-        catch { }
+        catch (Exception e) { throw new ApplicationException(e.Message); }
     }
     #endregion
 
@@ -569,7 +569,9 @@ public class WebConfigManager : IWebConfigManager
         Configuration config = GetWebConfigurationForSite(site);
         if (!smtpInfo.Enabled)
         {
-            config.SectionGroups.Remove("system.net");
+            ConfigurationSectionGroup mailGroup = config.GetSectionGroup("system.net/mailSettings");
+            if (mailGroup != null)
+                mailGroup.Sections.Remove("smtp");
             config.Save(System.Configuration.ConfigurationSaveMode.Modified);
             return true;
         }
@@ -958,8 +960,10 @@ public class WebConfigManager : IWebConfigManager
             map.ExeConfigFilename = System.IO.Path.Combine(physicalPath, "web.config");
             config = ConfigurationManager.OpenMappedExeConfiguration(map, ConfigurationUserLevel.None);
         }
-        catch (System.UnauthorizedAccessException) 
+        catch (System.UnauthorizedAccessException ue) 
         {
+          if (doImpersonate)
+            throw new ApplicationException(ue.Message);
           try
           {
             config = WebConfigurationManager.OpenWebConfiguration(path); //using this for protected access on root directory web.config 
@@ -1038,6 +1042,8 @@ public class WebConfigManager : IWebConfigManager
     
     private bool SaveLocation(ConfigurationLocationCollection locations, ISite site, List<AuthorizationRule> rules)
     {
+        if (site.Name != "" && site.Path.Contains(AGSInstanceUtil.GetServicesVirtualPath()) && FindLocation(site) == null)
+            return false;
 
         Configuration config = GetWebConfiguration(site);
         SaveRules(config, rules);
@@ -1109,8 +1115,8 @@ public class WebConfigManager : IWebConfigManager
             if (node.Name != "location") continue;
             if (node.Attributes["path"].Value == path)
             {
-                locationNode = node.CloneNode(false);
-                root.RemoveChild(node);
+                locationNode = node;
+                break;
             }
         }
 
