@@ -81,7 +81,11 @@ namespace VisualStudio80Utility
             if (dte == null)
                 return null;
 
-            Project project = dte.ActiveDocument.ProjectItem.ContainingProject;
+            Document activeDocument = dte.ActiveDocument;
+            if (activeDocument == null || activeDocument.ProjectItem == null)
+                return null;
+
+            Project project = activeDocument.ProjectItem.ContainingProject;
 
             return project;
         }
