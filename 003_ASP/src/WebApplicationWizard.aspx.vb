@@ -404,15 +404,15 @@ Partial Public Class Applications_WebApplicationWizard
     Private Function GetIdentity(ByVal site As ISite, ByRef status As String) As ESRI.ArcGIS.ADF.Identity
         status = String.Empty
         Dim userName As String = String.Empty
-        Dim domainName As String = String.Empty
-        Dim wfsSystemUser As Boolean = False
+        Dim password As String = String.Empty
+        Dim impersonate As Boolean = False
         Dim on403 As String = String.Empty
         Dim webConfigMan As IWebConfigManager = ApplicationBuilderFactory.GetWebConfigManager
         Dim appIdentity As ESRI.ArcGIS.ADF.Identity = New ESRI.ArcGIS.ADF.Identity()
 
         Dim webconfigFileFound As Boolean = False
         Try
-            webconfigFileFound = webConfigMan.GetIdentity(site, wfsSystemUser, userName, domainName, status)
+            webconfigFileFound = webConfigMan.GetIdentity(site, impersonate, userName, password, status)
         Catch
         End Try
 
@@ -424,7 +424,7 @@ Partial Public Class Applications_WebApplicationWizard
                     domain = userName.Substring(0, slashIndex)
                     userName = userName.Substring(slashIndex + 1)
                 End If
-                appIdentity = New ESRI.ArcGIS.ADF.Identity(userName, domainName, domain)
+                appIdentity = New ESRI.ArcGIS.ADF.Identity(userName, password, domain)
             End If
         End If
         Return appIdentity

@@ -579,7 +579,7 @@ public class ADFWebApplication : System.Xml.Serialization.IXmlSerializable, ISer
     public void LoadIdentityForWebApp()
     {
 
-        string appPoolIdentityMode = string.Empty;
+        string status = string.Empty;
         string UserName = string.Empty;
         string pwd = string.Empty;
         bool hasIdentity = false;
@@ -589,7 +589,7 @@ public class ADFWebApplication : System.Xml.Serialization.IXmlSerializable, ISer
         bool identityIsApplicationSpecific = false; // by default, not application specific
         try
         {
-            hasIdentity = iWcMgr.GetIdentity(Website, out identityIsApplicationSpecific, out UserName, out pwd, out appPoolIdentityMode);
+            hasIdentity = iWcMgr.GetIdentity(Website, out identityIsApplicationSpecific, out UserName, out pwd, out status);
         }
         catch (System.Exception)
         {
