@@ -664,7 +664,6 @@ Partial Public Class Modules_Applications_Wizard_SelectLayersStep
                             If (subUIParam Is Nothing) Then
                                 Continue For
                             End If
-                            ''This was done to fix the bug: 00129051
                             propGroup.Label = subUIParam.Label
 
                             If (Not subUIParam.Choices Is Nothing AndAlso subUIParam.Choices.Length > 0) Then

@@ -614,7 +614,7 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
                 wc.CallbackResults.Add(CallbackResult.CreateJavaScript("HideTaskConfigurator();"))
                 ' refresh the task nodes on the list here (not just on the client)
 
-                ' Bug NIM035071 - Refreshing the tree does NOT reset the selected node.
+                ' Refreshing the tree does NOT reset the selected node.
                 SelectedTasks.SelectedNode.Refresh()
 
                 ' The update manager will only update webcontrols in the next pass thru
@@ -625,7 +625,7 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
                 If (Not cc Is Nothing) Then
                     cc.CallbackResults.Add(CallbackResult.CreateJavaScript("HideTaskConfigurator();"))
 
-                    ' Bug NIM035071 - Refreshing the tree does NOT reset the selected node.
+                    ' Refreshing the tree does NOT reset the selected node.
                     SelectedTasks.SelectedNode.Refresh()
                     ' The update manager will only update webcontrols in the next pass thru
                     cc.CallbackResults.CopyFrom(SelectedTasks.CallbackResults)

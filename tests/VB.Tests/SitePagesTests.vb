@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Imports System.Web
 
 ''' <summary>
-''' Sign-in, the home page, the error handling of Global.asax and the plain pages (issue 3). Sign-in
+''' Sign-in, the home page, the error handling of Global.asax and the plain pages. Sign-in
 ''' and the error requests run in sessions of their own, so the fixture's session is untouched.
 ''' </summary>
 <Collection("Manager site")>
