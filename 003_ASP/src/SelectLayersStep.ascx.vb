@@ -464,7 +464,6 @@ Partial Public Class Modules_Applications_Wizard_SelectLayersStep
         ' After a rename, a service node's Value and Text differ. Value still matches the working
         ' item and Text matches the model item. Text can also carry the FailedToInit suffix, which
         ' is stripped before the model lookup.
-        Dim mapResValue As String = selectedNode.Value
         resourceName = selectedNode.Text
         resourceName = resourceName.Replace(" " & Resources.ManagerResources.FailedToInit, "")
         mapResourceValue = selectedNode.Value

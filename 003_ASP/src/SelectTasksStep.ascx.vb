@@ -371,7 +371,7 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
                 task.Path = parentPath
 
                 ' Decode the node's tagged content if any into a string that references folder path information             
-                Dim decodedTagContent = Server.HtmlDecode(CType(node.Value, String))
+                Dim decodedTagContent = Server.HtmlDecode(node.Value)
                 Dim convertedTag As String
                 ' "&lt;Task .../&gt;" decodes to "<Task .../>" and is kept as a tag. A plain task
                 ' name such as "Search" gives a Nothing tag.
@@ -1338,7 +1338,7 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
                 If (String.IsNullOrEmpty(locChain)) Then
                     locChain = tempParent.Text
                 Else
-                    locChain = CStr(tempParent.Text) & "/" & locChain
+                    locChain = tempParent.Text & "/" & locChain
                 End If
 
                 tempParent = TryCast(tempParent.Parent, TreeViewPlusNode)
@@ -1548,7 +1548,6 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
     End Sub
 
     Private Function GetADFControlsCollectionFromModel() As ControlCollection
-        Dim adfControlsCollection As ControlCollection = New ControlCollection(New System.Web.UI.Page())
         Dim adfPage As ADFWebPage = WizardState.Current.ApplicationModel.WebPage
         Return adfPage.GetADFControlsCollection()
     End Function

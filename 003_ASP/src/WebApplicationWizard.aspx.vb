@@ -176,7 +176,6 @@ Partial Public Class Applications_WebApplicationWizard
         Dim isRemote As Boolean = String.Compare((hostDisplay), System.Environment.MachineName, True) <> 0
 
         Try
-            Dim webAppStatus As String = String.Empty
             ' copy files over from default web application to new web
             ' application, assuming it is not open for edit in producing web page
             ' and assuming that the web app name has been changed
@@ -360,7 +359,6 @@ Partial Public Class Applications_WebApplicationWizard
             'ignore all errors
         End Try
 
-        Dim totalSessionItemCount As Integer = Session.Keys.Count
         Try
             Dim numCount As Integer = 0
             'index-based loop because removing items from the collection would invalidate an enumerator
@@ -406,7 +404,6 @@ Partial Public Class Applications_WebApplicationWizard
         Dim userName As String = String.Empty
         Dim password As String = String.Empty
         Dim impersonate As Boolean = False
-        Dim on403 As String = String.Empty
         Dim webConfigMan As IWebConfigManager = ApplicationBuilderFactory.GetWebConfigManager
         Dim appIdentity As ESRI.ArcGIS.ADF.Identity = New ESRI.ArcGIS.ADF.Identity()
 
@@ -432,7 +429,6 @@ Partial Public Class Applications_WebApplicationWizard
 
     Private Sub CreateImage(ByVal site As ISite)
         Try
-            Dim polyGeomList As List(Of String) = New List(Of String)()
             Dim resourceItem As MapResourceItem = Nothing
             Dim webExtent As Envelope = Nothing
             Dim mapResourceName As String = String.Empty

@@ -239,7 +239,6 @@ public abstract class ADFWebPageParser
                     TagPrefix prefix = tagPrefixes.GetTagPrefixByNamespace(node.NamespaceURI);
                     string localName = node.LocalName;
                     if (prefix == null) throw new System.ApplicationException("No TagPrefix found for " + localName);
-                    string nodeType = string.Format("{0}.{1},{2}", prefix.Namespace, localName, prefix.Assembly);
                     string specificControl = Utility.GetXmlAttribute(node, "TaskControl");
 
                     TaskInfo task = TaskConfiguration.FindTask(localName, specificControl);

@@ -97,7 +97,6 @@ public abstract class ManagerApplication
             foreach (XmlNode node in nodes)
             {
                 string moduleId = Utility.GetXmlAttribute(node, "id");
-                string moduleRoles = Utility.GetXmlAttribute(node, "roles");
                 string modulePath = Utility.GetXmlAttribute(node, "path");
                 string moduleAssembly = Utility.GetXmlAttribute(node, "assembly");
                 string moduleProvider = Utility.GetXmlAttribute(node, "moduleProvider");

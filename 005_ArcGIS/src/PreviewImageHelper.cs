@@ -220,7 +220,6 @@ public abstract class PreviewImageHelper
       double queryXMax = extent.XMax;
       double queryYMin = extent.YMin;
       double queryYMax = extent.YMax;
-      int levelId = lodInfo.LevelID;
       double tileExtentHeight = lodInfo.TileExtentHeight;
       double tileExtentWidth = lodInfo.TileExtentWidth;
       double levelScale = lodInfo.Scale;

@@ -1755,9 +1755,8 @@ public class ServicesBrowser : CompositeControl
                     obj = _type.Assembly.CreateInstance(_type.FullName);
             }
         }
-        catch (Exception e)
+        catch (Exception)
         {
-            string msg = e.Message;
         }
         return obj;
     }

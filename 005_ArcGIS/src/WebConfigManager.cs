@@ -478,7 +478,7 @@ public class WebConfigManager : IWebConfigManager
             SqlCommand cmd = conn.CreateCommand();
             cmd.CommandText = "if not exists (select * from master.dbo.syslogins where loginname = @userName) EXEC sp_grantlogin @userName";
             cmd.Parameters.AddWithValue("@userName", userName);
-            int rowsAffected = cmd.ExecuteNonQuery();
+            cmd.ExecuteNonQuery();
             cmd = conn.CreateCommand();
             cmd.CommandText = "exec sp_grantdbaccess @userName";
             cmd.Parameters.AddWithValue("@userName", userName);
@@ -949,8 +949,6 @@ public class WebConfigManager : IWebConfigManager
         {
             impersonator.Impersonate();
             string portString = string.Format(":{0}:", site.Port);
-            string instanceName = String.Empty;
-            string siteId = IISHelper.GetSiteIdentifier(site.Host, portString, out instanceName);
             // the configuration system cannot ask the web server (IISHelper's metabase) for the folder of the path, and
             // Mono's web configuration of another site is its own: the folder's web.config is opened as a file
             string physicalPath, status;

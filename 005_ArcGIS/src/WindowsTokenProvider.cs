@@ -9,7 +9,7 @@ public abstract class WindowsTokenProvider
     // from winbase.h
     private const int LOGON32_PROVIDER_DEFAULT = 0;
     private const int LOGON32_LOGON_INTERACTIVE = 2;
-    private const int LOGON32_LOGON_NETWORK = (int)3;
+    private const int LOGON32_LOGON_NETWORK = 3;
 
     [DllImport("advapi32.dll", SetLastError = true, CharSet = CharSet.Auto)]
     private static extern int LogonUser(string lpszUserName,

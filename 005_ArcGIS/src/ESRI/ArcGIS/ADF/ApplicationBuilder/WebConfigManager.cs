@@ -454,7 +454,7 @@ namespace ESRI.ArcGIS.ADF.ApplicationBuilder
                 SqlCommand cmd = conn.CreateCommand();
                 cmd.CommandText = "if not exists (select * from master.dbo.syslogins where loginname = @userName) EXEC sp_grantlogin @userName";
                 cmd.Parameters.AddWithValue("@userName", userName);
-                int returnVal = cmd.ExecuteNonQuery();
+                cmd.ExecuteNonQuery();
                 cmd = conn.CreateCommand();
                 cmd.CommandText = "exec sp_grantdbaccess @userName";
                 cmd.Parameters.AddWithValue("@userName", userName);

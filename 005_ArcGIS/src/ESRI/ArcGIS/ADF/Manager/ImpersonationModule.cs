@@ -1,5 +1,4 @@
 using System;
-using System.Security.Principal;
 using System.Web;
 
 namespace ESRI.ArcGIS.ADF.Manager
@@ -26,7 +25,6 @@ namespace ESRI.ArcGIS.ADF.Manager
             HttpApplication application = (HttpApplication)source;
             HttpContext context = application.Context;
             
-            IPrincipal user = application.User;
 
             System.Web.Security.MembershipUser membershipUser = null;
             try
