@@ -32,16 +32,7 @@ public class ThemeLocalizer
     public static string GetTheme()
     {
         // Get the preferred language from the browser
-        string locale = null;
-        string[] userLanguages = HttpContext.Current.Request.UserLanguages;
-        if (userLanguages != null && userLanguages.Length > 0)
-            locale = userLanguages[0];
-        if (string.IsNullOrEmpty(locale)) locale = LocaleUtility.DefaultLocale;
-        locale = locale.Split(';')[0].ToLower();
-        foreach (char c in locale)
-        {
-            if (!char.IsLetterOrDigit(c) && c != '-') { locale = LocaleUtility.DefaultLocale.ToLower(); break; }
-        }
+        string locale = LocaleUtility.GetBrowserLocale();
 
         string theme = null;
         while (theme == null)

@@ -167,13 +167,7 @@ public static class Utility
     public static string GetHelpFileLocation()
     {
         const string helpFileFormat = "/Help{0}/index.htm";
-        string[] userLanguages = HttpContext.Current.Request.UserLanguages;
-        string locale = (userLanguages != null && userLanguages.Length > 0) ? userLanguages[0] : null;
-        locale = string.IsNullOrEmpty(locale) ? LocaleUtility.DefaultLocale : locale.Split(';')[0].ToLower();
-        foreach (char c in locale)
-        {
-            if (!char.IsLetterOrDigit(c) && c != '-') { locale = LocaleUtility.DefaultLocale; break; }
-        }
+        string locale = LocaleUtility.GetBrowserLocale();
 
         while (!locale.Equals(LocaleUtility.DefaultLocale))
         {
