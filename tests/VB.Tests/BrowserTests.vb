@@ -63,7 +63,8 @@ Public Class BrowserTests
         _wait.Until(Function(d)
                         d.SwitchTo().DefaultContent()
                         d.SwitchTo().Frame("ContentFrame")
-                        Return d.FindElements(By.Id(elementOnPage)).Count > 0
+                        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return document.readyState")) = "complete" AndAlso
+                               d.FindElements(By.Id(elementOnPage)).Count > 0
                     End Function)
     End Sub
 
@@ -119,14 +120,15 @@ Public Class BrowserTests
         Assert.EndsWith("/Lakes/Default.aspx", _driver.FindElement(By.Id("SiteManager_Link_" & renamed)).Text)
     End Sub
 
-    ''' <summary>Switches to the wizard step shown in the wizard's frame once it has the element.</summary>
+    ''' <summary>Switches to the wizard step shown in the wizard's frame once it has the element and has loaded
+    ''' (a callback sent before the page's end lacks the form's fields).</summary>
     Private Sub WaitForStep(stepPage As String, elementOnStep As String)
         _wait.Until(Function(d)
                         d.SwitchTo().DefaultContent()
                         d.SwitchTo().Frame("ContentFrame")
                         If d.FindElements(By.TagName("iframe")).Count = 0 Then Return False
                         d.SwitchTo().Frame(0)
-                        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return location.pathname")).Contains(stepPage) AndAlso
+                        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return document.readyState == 'complete' ? location.pathname : ''")).Contains(stepPage) AndAlso
                                d.FindElements(By.Id(elementOnStep)).Count > 0
                     End Function)
     End Sub
