@@ -63,10 +63,16 @@ Public Class BrowserTests
         _wait.Until(Function(d)
                         d.SwitchTo().DefaultContent()
                         d.SwitchTo().Frame("ContentFrame")
-                        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return document.readyState")) = "complete" AndAlso
-                               d.FindElements(By.Id(elementOnPage)).Count > 0
+                        Return HasLoadedWith(d, elementOnPage)
                     End Function)
     End Sub
+
+    ''' <summary>Whether the page has the element and has finished loading (a callback sent before the page's end
+    ''' lacks the form's fields).</summary>
+    Private Shared Function HasLoadedWith(d As IWebDriver, elementId As String) As Boolean
+        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return document.readyState")) = "complete" AndAlso
+               d.FindElements(By.Id(elementId)).Count > 0
+    End Function
 
     ''' <summary>Pages through the list of web applications until the application's row shows.</summary>
     Private Function ShowApplication(name As String) As String
@@ -120,16 +126,15 @@ Public Class BrowserTests
         Assert.EndsWith("/Lakes/Default.aspx", _driver.FindElement(By.Id("SiteManager_Link_" & renamed)).Text)
     End Sub
 
-    ''' <summary>Switches to the wizard step shown in the wizard's frame once it has the element and has loaded
-    ''' (a callback sent before the page's end lacks the form's fields).</summary>
+    ''' <summary>Switches to the wizard step shown in the wizard's frame once it has the element and has loaded.</summary>
     Private Sub WaitForStep(stepPage As String, elementOnStep As String)
         _wait.Until(Function(d)
                         d.SwitchTo().DefaultContent()
                         d.SwitchTo().Frame("ContentFrame")
                         If d.FindElements(By.TagName("iframe")).Count = 0 Then Return False
                         d.SwitchTo().Frame(0)
-                        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return document.readyState == 'complete' ? location.pathname : ''")).Contains(stepPage) AndAlso
-                               d.FindElements(By.Id(elementOnStep)).Count > 0
+                        Return CStr(CType(d, IJavaScriptExecutor).ExecuteScript("return location.pathname")).Contains(stepPage) AndAlso
+                               HasLoadedWith(d, elementOnStep)
                     End Function)
     End Sub
 
