@@ -914,7 +914,7 @@ Namespace ASP
             CType(ctrl, Control).ApplyStyleSheetSkin(Me)
             CType(ctrl, ESRI.ArcGIS.ADF.Web.UI.WebControls.WebControl).UseDefaultWebResources = True
             CType(ctrl, Control).ID = "btnSetGeocodeServiceShowAllScore"
-            ctrl.CallbackArgumentsJavaScript = "'showAllCandidates='+g_minMatchScore"
+            ctrl.CallbackArgumentsJavaScript = "'showAllCandidates='+($get('ddlShowAll').selectedIndex==1)"
             CType(ctrl, IAttributeAccessor).SetAttribute("style", "display:none")
             AddHandler ctrl.Clicked, AddressOf Me.SetGeocodeServiceShowAllCandidates
             Return ctrl

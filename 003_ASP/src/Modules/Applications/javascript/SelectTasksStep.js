@@ -192,9 +192,7 @@ function SetGeocodeSericeMinMatchScore(box) {
     $get('btnSetGeocodeServiceMinMatchScore').click();
 }
 
-// btnSetGeocodeServiceShowAllScore sends g_minMatchScore as its showAllCandidates argument.
 function SetGeocodeSericeShowAllCandidates(list) {
-    g_minMatchScore = list.value;
     $get('btnSetGeocodeServiceShowAllScore').click();
 }
 
