@@ -132,6 +132,7 @@ Public Class Manager_Framework_DataSourceDiscovery
     End Sub
 
     Protected Overrides Sub OnPreRender(ByVal e As System.EventArgs)
+        MyBase.OnPreRender(e)
 
         ' Runs only on full page loads, because a partial postback keeps the page and the globals
         ' set here in place. sb is already set, since child controls are always created before
