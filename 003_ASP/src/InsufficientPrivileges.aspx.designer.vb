@@ -140,7 +140,7 @@ Namespace ASP
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<body>" & vbCrLf & "    "))
             Dim form As HtmlForm = BuildControlform1()
             parser.AddParsedSubObject(form)
-            parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    </form>" & vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf))
+            parser.AddParsedSubObject(New LiteralControl(vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf))
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()> _
