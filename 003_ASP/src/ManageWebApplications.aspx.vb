@@ -119,7 +119,7 @@ Partial Class Applications_ManageWebApplications
         For Each currentSite As Site In webSites
             ' Only sites whose recorded version contains "9.2" are migrated. Other sites add
             ' nothing to the report.
-            If currentSite.ADFVersion.Contains("9.2") Then
+            If currentSite.ADFVersion IsNot Nothing AndAlso currentSite.ADFVersion.Contains("9.2") Then
                 migrationMessage.AppendFormat("====== Updating Site {0} at {1} =====:::", currentSite.Name, currentSite.PhysicalPath)
                 Dim errorMessage As String = String.Empty
                 ' True when the site's host name differs from this machine's name, compared
@@ -155,18 +155,20 @@ Partial Class Applications_ManageWebApplications
             End If
         Next
 
-        ' This runs once, after every site has been processed, and whether or not any site failed.
+        ' This runs once, after every site has been processed, and only when no site failed.
         ' Only a privilege error here is caught and added to the report.
-        Dim versionImpersonation As New WindowsVistaImpersonation()
-        Try
-            versionImpersonation.Impersonate()
-            SiteConfiguration.UpdateVersionForAllSites(Utility.GetADFVersion())
-        Catch ex As UnauthorizedAccessException
-            success = False
-            migrationMessage.Append(Resources.ManagerResources.InsufficientPrivilegeToAccess)
-        Finally
-            versionImpersonation.UndoImpersonation()
-        End Try
+        If success Then
+            Dim versionImpersonation As New WindowsVistaImpersonation()
+            Try
+                versionImpersonation.Impersonate()
+                SiteConfiguration.UpdateVersionForAllSites(Utility.GetADFVersion())
+            Catch ex As UnauthorizedAccessException
+                success = False
+                migrationMessage.Append(Resources.ManagerResources.InsufficientPrivilegeToAccess)
+            Finally
+                versionImpersonation.UndoImpersonation()
+            End Try
+        End If
 
         ' The flag is written as a JavaScript boolean literal.
         Dim successString As String = If(success, "true", "false")
@@ -745,7 +747,7 @@ Partial Class Applications_ManageWebApplications
                 Dim serverManager As IWebServerManager = ApplicationBuilderFactory.GetWebServerManager()
                 Dim physicalPath As String = serverManager.GetPhysicalPathForSite(existingSite, True, errorMessage)
                 If Not String.IsNullOrEmpty(errorMessage) Then
-                    switcher.CallbackResults.Add(CallbackResult.CreateJavaScript(String.Format("SiteManager.UpgradeOnError('{0}');", errorMessage)))
+                    switcher.CallbackResults.Add(CallbackResult.CreateJavaScript(String.Format("SiteManager.UpgradeOnError('{0}');", Utility.MakeStringJavascriptSafe(errorMessage))))
                 Else
                     Try
                         errorMessage = String.Empty

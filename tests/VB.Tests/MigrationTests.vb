@@ -180,6 +180,8 @@ Public Class MigrationTests
 
                 Assert.Contains("SiteManager.UpgradeOnError('Unable to locate website physical path", upgradeReply)
                 Assert.Contains("SiteManager.MigrateApps_OnReturn(false,", migrateReply)
+                ' a failed application keeps its older version, to be migrated again
+                Assert.Contains("<ADFVersion>9.2.0.0</ADFVersion>", File.ReadAllText(DataFile("Sites.xml")))
                 Assert.False(Directory.Exists(_oldApp))
             End Sub)
     End Sub
