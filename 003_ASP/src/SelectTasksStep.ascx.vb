@@ -1003,7 +1003,7 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
             Return
         End If
 
-        SelectedTasks.Nodes.Remove(selectedNode)
+        GetParentNodeCollection(selectedNode).Remove(selectedNode)
 
         Dim nodeIsTask As Boolean = False
         If SelectedTasks.Nodes.Count > 0 Then
@@ -1212,8 +1212,6 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
             Return
         End If
 
-        ' Removing the node does not shift the nodes before it, so the index counting below still
-        ' holds.
         SelectedServicesTree.Nodes.RemoveAt(selectedNodeIndex)
 
         ' update the display
@@ -1254,15 +1252,9 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
             Next
 
             ' find what deleted item's index is in the geocode resources
-            Dim resourceItemIndex As Integer = 0
-            ' Counts the geocode nodes before the removed one to get its position in the manager.
-            ' Nodes [Geo A, GP X, Geo B] with Geo B removed give index 1. This relies on the tree
-            ' keeping each type in manager order.
-            For i As Integer = 0 To selectedNodeIndex - 1 Step 1
-                If TypeOf SelectedServicesTree.Nodes(i).Data Is GeocodeResourceItem Then
-                    resourceItemIndex = resourceItemIndex + 1
-                End If
-            Next
+            ' The position is looked up in the model's manager, since items that failed to
+            ' initialize are in the manager but have no node in the tree.
+            Dim resourceItemIndex As Integer = Me.WebSiteModel.WebPage.GeocodeResourceManager.ResourceItems.IndexOf(CType(selectedNode.Data, GeocodeResourceItem))
 
             ' remove it
             Me.RemoveGeocodeResourceFromModel(resourceItemIndex)
@@ -1303,13 +1295,8 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
             Next
 
             ' find what deleted item's index is in the geoprocessing resources
-            Dim resourceItemIndex As Integer = 0
-            ' Same position mapping as for geocode, counting only geoprocessing nodes.
-            For i As Integer = 0 To selectedNodeIndex - 1 Step 1
-                If TypeOf SelectedServicesTree.Nodes(i).Data Is GeoprocessingResourceItem Then
-                    resourceItemIndex = resourceItemIndex + 1
-                End If
-            Next
+            ' Looked up in the model's manager, as for geocode.
+            Dim resourceItemIndex As Integer = Me.WebSiteModel.WebPage.GeoprocessingResourceManager.ResourceItems.IndexOf(CType(selectedNode.Data, GeoprocessingResourceItem))
 
             ' remove it
             Me.RemoveGeoprocessingResourceFromModel(resourceItemIndex)
@@ -1449,14 +1436,14 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
     End Function
 
     Private Function IsNodeInCurrentNodes(ByVal newNodeInfo As ResourceInfo) As Boolean
-        Dim newNodeDataInfo As ResourceInfo
+        Dim newNodeDataInfo As GISResourceItem
         For Each tempNode As TreeViewPlusNode In SelectedServicesTree.Nodes
-            newNodeDataInfo = TryCast(tempNode.Data, ResourceInfo)
-            If Not newNodeDataInfo Is Nothing Then
+            newNodeDataInfo = TryCast(tempNode.Data, GISResourceItem)
+            If Not newNodeDataInfo Is Nothing AndAlso Not newNodeDataInfo.Definition Is Nothing Then
                 'make sure comparing same types
-                If newNodeInfo.Type = newNodeDataInfo.Type Then
+                If (newNodeInfo.Type = ESRI.ArcGIS.ADF.Web.DataSources.ResourceType.Geocode) = (TypeOf newNodeDataInfo Is GeocodeResourceItem) Then
                     ''services need to be unique only under current node's directory
-                    If String.Equals(newNodeInfo.ResourceDefinition, newNodeDataInfo.ResourceDefinition) Then
+                    If String.Equals(newNodeInfo.ResourceDefinition, newNodeDataInfo.Definition.ResourceDefinition) Then
                         Return True
                     End If
                 End If
@@ -1711,9 +1698,10 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
 
         Dim nodeCollection As TreeViewPlusNodeCollection = GetParentNodeCollection(selectedNode)
         Dim indexOfNode As Integer = GetIndexOfNode(selectedNode)
+        Dim parentOfNode As TreeViewPlusNode = TryCast(selectedNode.Parent, TreeViewPlusNode)
         nodeCollection.Remove(selectedNode)
         ' Selection moves to the previous sibling, or to the first remaining node in the same
-        ' collection.
+        ' collection, or else to the parent folder.
         If indexOfNode > 0 Then ' Node was not the first one - set the new selected node to the 
             'node one up the list
             SelectedTasks.SelectedNode = nodeCollection(indexOfNode - 1)
@@ -1722,6 +1710,8 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
             SelectedTasks.SelectedNode = nodeCollection(0)
         ElseIf SelectedTasks.Nodes.Count = 0 Then
             SelectedTasks.SelectedNode = Nothing
+        Else
+            SelectedTasks.SelectedNode = parentOfNode
         End If
     End Sub
 

@@ -48,4 +48,26 @@ Partial Public Class BrowserTests
 
         Assert.Contains("Title=""Search Attributes"" NavigationPath=""Finders""", File.ReadAllText(Path.Combine(_site.AppsFolder, "Marsh", "default.aspx")))
     End Sub
+
+    <Fact>
+    Public Sub WizardRemovesATaskFromItsFolder()
+        NameNewApplication("Marten")
+        AddMapService()
+        NextTo("SelectTasksStep")
+        AddSearchAttributesTask()
+        _driver.FindElement(By.Id("btnAddFolder")).Click()
+        _wait.Until(Function(d) d.FindElements(By.XPath("//*[@id='SelectedTasks']//span[.='New Folder']")).Count = 1)
+        _driver.FindElement(By.XPath("//*[@id='SelectedTasks']//span[.='Search Attributes']")).Click()
+        ClickArrow("btnRight")
+        _wait.Until(Function(d) d.FindElements(By.XPath("//*[@id='SelectedTasks']//li[span='New Folder']//span[.='Search Attributes']")).Count = 1)
+        ' the task in the folder is still the selected one, so the arrow out of it is on
+        _wait.Until(Function(d) d.FindElement(By.Id("btnLeft")).GetCssValue("opacity") = "1")
+        _driver.FindElement(By.Id("LinkButton2")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("btnRemoveTaskOK")).Displayed)
+        _driver.FindElement(By.Id("btnRemoveTaskOK")).Click()
+        _wait.Until(Function(d) d.FindElement(By.Id("SelectedTasks")).Text = "New Folder")
+        NextTo()
+
+        Assert.DoesNotContain("SearchAttributesTask", File.ReadAllText(Path.Combine(_site.AppsFolder, "Marten", "default.aspx")))
+    End Sub
 End Class

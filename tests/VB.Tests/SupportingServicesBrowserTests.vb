@@ -27,6 +27,9 @@ Partial Public Class BrowserTests
         _driver.FindElement(By.Id("cmdAddService")).Click()
         DoubleClick(addresses)
         _wait.Until(Function(d) d.FindElement(By.Id("SelectedServicesTree")).Text = "Addresses")
+        ' picked again, it is not added a second time
+        _driver.FindElement(By.Id("cmdAddService")).Click()
+        DoubleClick(addresses)
         ' its settings show Show all candidates: False for a new service, True once chosen and the service selected again
         Dim showsAll = Function(shown As String) As Boolean
                            _driver.FindElement(By.XPath("//*[@id='SelectedServicesTree']//span[.='Addresses']")).Click()
