@@ -104,8 +104,6 @@ Partial Public Class Applications_WebApplicationWizard
                         WebApplicationModel.Website.Port = builderSettings.DefaultPort
                         WebApplicationModel.Website.HttpScheme = builderSettings.DefaultHttpScheme
                         WebApplicationModel.Website.InternetHost = builderSettings.DefaultInternetHost
-
-                        WebApplicationModel.Website.InternetHost = Convert.ToString(builderSettings.DefaultPort)
                     End Using
                 End If
 
