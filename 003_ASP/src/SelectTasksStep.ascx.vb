@@ -1436,14 +1436,14 @@ Partial Class Modules_Applications_Wizard_SelectTasksStep
     End Function
 
     Private Function IsNodeInCurrentNodes(ByVal newNodeInfo As ResourceInfo) As Boolean
-        Dim newNodeDataInfo As GISResourceItem
+        Dim nodeResourceItem As GISResourceItem
         For Each tempNode As TreeViewPlusNode In SelectedServicesTree.Nodes
-            newNodeDataInfo = TryCast(tempNode.Data, GISResourceItem)
-            If Not newNodeDataInfo Is Nothing AndAlso Not newNodeDataInfo.Definition Is Nothing Then
+            nodeResourceItem = TryCast(tempNode.Data, GISResourceItem)
+            If Not nodeResourceItem Is Nothing AndAlso Not nodeResourceItem.Definition Is Nothing Then
                 'make sure comparing same types
-                If (newNodeInfo.Type = ESRI.ArcGIS.ADF.Web.DataSources.ResourceType.Geocode) = (TypeOf newNodeDataInfo Is GeocodeResourceItem) Then
+                If (newNodeInfo.Type = ESRI.ArcGIS.ADF.Web.DataSources.ResourceType.Geocode) = (TypeOf nodeResourceItem Is GeocodeResourceItem) Then
                     ''services need to be unique only under current node's directory
-                    If String.Equals(newNodeInfo.ResourceDefinition, newNodeDataInfo.Definition.ResourceDefinition) Then
+                    If String.Equals(newNodeInfo.ResourceDefinition, nodeResourceItem.Definition.ResourceDefinition) Then
                         Return True
                     End If
                 End If
