@@ -20,6 +20,9 @@ Partial Public Class BrowserTests
 
         NextTo("SelectTasksStep", "SelectMapElementsStep", "SelectPagePropertiesStep", "LocalServersStep")
         _wait.Until(Function(d) d.FindElement(By.Id("lnkChange")).Displayed)
+        ' the step's script also fills the account's box from a page method: a name typed before its answer is overwritten
+        _wait.Until(Function(d) CLng(CType(d, IJavaScriptExecutor).ExecuteScript(
+            "return performance.getEntriesByType('resource').filter(function(e) { return /GetWebApplicationUserIdentityUserName/.test(e.name); }).length")) > 0)
         _driver.FindElement(By.Id("lnkChange")).Click()
         _driver.FindElement(By.Id("txtUserName")).SendKeys(Keys.Control & "a" & Keys.Null & "LOCAL\mapuser")
         _driver.FindElement(By.Id("txtPassword")).SendKeys("Map-Pass1")
