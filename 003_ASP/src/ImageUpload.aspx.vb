@@ -34,8 +34,10 @@ Public Class Modules_Applications_Wizard_MapPageElements_ImageUpload
             If IsValidImageFile(fileName) = False Then
                 scriptText = String.Format("UploadFailure('{0}');", Resources.ManagerResources.EnterValidImageFile)
             Else
-                Dim physicalPath As String = directoryPhysicalPath.Value
-                Dim subfolder As String = imagesSubFolder.Value
+                ' The folder is the wizard's web application folder, not what the page posts, so the file
+                ' is written only there.
+                Dim physicalPath As String = ESRI.ArcGIS.ADF.ApplicationBuilder.WizardState.Current.ApplicationModel.WebsitePhysicalPath
+                Dim subfolder As String = ESRI.ArcGIS.ADF.ApplicationBuilder.WizardState.Current.ApplicationModel.ImagesSubFolder
 
                 If String.IsNullOrEmpty(physicalPath) OrElse String.IsNullOrEmpty(subfolder) Then
                     ' It is possible for the page to put up this file upload control without this

@@ -96,7 +96,9 @@ Partial Public Class Modules_Applications_Wizard_SelectLayersStep
                     ' From here on the new name is used, including for the map refresh at the end.
                     mapResourceName = args.NewValue
                     pnl.CallbackResults.CopyFrom((RefreshMapResourceItemName(selectedNode, args.NewValue)))
-                    ApplyMapResourceItemNameChange(oldName, newName)
+                    ' Looked up by node Value, the name the working item kept; oldName is the previous
+                    ' new name after a second rename.
+                    ApplyMapResourceItemNameChange(selectedNode.Value, newName)
                     pnl.CallbackResults.Add(CallbackResult.CreateJavaScript("g_selectedLayerName = " & ToJavaScriptString(newName) & ";"))
 
                     Dim script As String = String.Format("RenameMapResource({0}, {1});" & vbCrLf & New String(ControlChars.Tab, 11), ToJavaScriptString(oldName), ToJavaScriptString(newName))
@@ -373,9 +375,9 @@ Partial Public Class Modules_Applications_Wizard_SelectLayersStep
         End If
 
         ' Undoes the append to the working collection by dropping its last item, which is where
-        ' the new item was added.
+        ' the new item was added, when it was added.
         If (Not resItemAdded) Then
-            If (MapResourceManager1.ResourceItems.Count > 0) Then
+            If (MapResourceManager1.ResourceItems.Count > 0 AndAlso MapResourceManager1.ResourceItems(MapResourceManager1.ResourceItems.Count - 1) Is rsItem) Then
                 MapResourceManager1.ResourceItems.RemoveAt(MapResourceManager1.ResourceItems.Count - 1)
             End If
         End If
@@ -1666,13 +1668,13 @@ Partial Public Class Modules_Applications_Wizard_SelectLayersStep
         Dim maxYString As String = btn.CallbackArguments("maxYString")
 
         Dim minXVal As Double = Double.NaN
-        Double.TryParse(minXString, minXVal)
+        If (Not Double.TryParse(minXString, minXVal)) Then minXVal = Double.NaN
         Dim minYVal As Double = Double.NaN
-        Double.TryParse(minYString, minYVal)
+        If (Not Double.TryParse(minYString, minYVal)) Then minYVal = Double.NaN
         Dim maxXVal As Double = Double.NaN
-        Double.TryParse(maxXString, maxXVal)
+        If (Not Double.TryParse(maxXString, maxXVal)) Then maxXVal = Double.NaN
         Dim maxYVal As Double = Double.NaN
-        Double.TryParse(maxYString, maxYVal)
+        If (Not Double.TryParse(maxYString, maxYVal)) Then maxYVal = Double.NaN
 
         If (Double.IsNaN(minXVal) OrElse Double.IsNaN(minYVal) OrElse Double.IsNaN(maxXVal) OrElse _
                 Double.IsNaN(maxYVal)) Then

@@ -182,6 +182,12 @@ Partial Class Modules_Applications_Wizard_SelectMapElementsStep
                 ' the page model.
                 Dim ovResource As Object = imageResource.Clone()
                 Dim ovMapResource As MapResourceItem = TryCast(ovResource, MapResourceItem)
+                ' The map's own first manager keeps the map's resources: the overview map is switched
+                ' to its separate manager first, and the resource goes there.
+                If discoveredMapResourceManagerFound Then
+                    ChangeMapResourceForOverviewMap(False, resourceName)
+                    discoveredMapResourceManager = FindMapResourceManagerForOverviewMap(discoveredMapResourceManagerFound)
+                End If
                 ' Clear and then Add, so the overview manager holds exactly this one resource
                 ' afterward and any earlier pick is dropped.
                 discoveredMapResourceManager.ResourceItems.Clear()
@@ -715,7 +721,7 @@ Partial Class Modules_Applications_Wizard_SelectMapElementsStep
                 CurrentWebPage.OverviewMap.MapResourceManager = CurrentWebPage.MapResourceManagers(counter - 1).ID
             Else
                 Dim newMapResourceManager As MapResourceManager = New MapResourceManager()
-                newMapResourceManager.ID = String.Format("MapResourceManager{0}", counter)
+                newMapResourceManager.ID = String.Format("MapResourceManager{0}", counter + 1)
                 CurrentWebPage.MapResourceManagers.Add(newMapResourceManager)
 
                 CurrentWebPage.OverviewMap.MapResourceManager = newMapResourceManager.ID

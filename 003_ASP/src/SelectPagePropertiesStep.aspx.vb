@@ -159,7 +159,10 @@ Partial Public Class Modules_Applications_Wizard_SelectPagePropertiesStep
         model.LoadThemesForWebApp()
         model.LoadPageThemeForWebApp()
 
-        txtTitle.Text = model.WebPage.PageTitle.Text
+        ' SetWebApplicationPageTitle creates the title Label on first use, so there may be none yet.
+        If (model.WebPage.PageTitle IsNot Nothing) Then
+            txtTitle.Text = model.WebPage.PageTitle.Text
+        End If
 
         ' Each bound item is one theme folder name, read back as a String in
         ' imageList_ItemDataBound.

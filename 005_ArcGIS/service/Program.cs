@@ -24,7 +24,8 @@ public static class Program
 
         // server sink chain: secure sink (decrypts the request) -> binary formatter
         IDictionary secureProperties = new Hashtable();
-        secureProperties["algorithm"] = ConfigurationManager.AppSettings["Algorithm"] ?? "DES";
+        secureProperties["algorithm"] = ConfigurationManager.AppSettings["Algorithm"] ?? "AES";
+        secureProperties["clientName"] = ConfigurationManager.AppSettings["ClientName"] ?? "ESRI.Manager";
         SecureServerChannelSinkProvider secureProvider = new SecureServerChannelSinkProvider(secureProperties, null);
         secureProvider.Next = new BinaryServerFormatterSinkProvider();
 

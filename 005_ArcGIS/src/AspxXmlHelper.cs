@@ -400,7 +400,7 @@ public abstract class AspxXmlHelper
     public static void RemoveSimpleXmlCommentAroundNode(XmlDocument xDoc, XmlNode node)
     {
         XmlNode parent = node.ParentNode;
-        if (parent != null && string.Compare(node.Name, "esriXmlComment", true) == 0)
+        if (parent != null && string.Compare(parent.Name, "esriXmlComment", true) == 0)
         {
             XmlNode grandParent = parent.ParentNode;
             if (grandParent != null)

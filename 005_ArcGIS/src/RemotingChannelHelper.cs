@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.Remoting.Channels;
 using System.Collections;
+using System.Configuration;
 using System.Runtime.Remoting.Channels.Tcp;
 
 using ESRI.ArcGIS.RemotingChannel;
@@ -15,7 +16,8 @@ using ESRI.ArcGIS.RemotingChannel;
             {
                 BinaryClientFormatterSinkProvider clientFormatterSinkProvider = new BinaryClientFormatterSinkProvider();
 
-                clientFormatterSinkProvider.Next = new SecureClientChannelSinkProvider("ESRI.Manager", "DES");
+                // the name that the service takes from its clients (its setting ClientName)
+                clientFormatterSinkProvider.Next = new SecureClientChannelSinkProvider(ConfigurationManager.AppSettings["ApplicationBuilderClientName"] ?? "ESRI.Manager", "AES");
 
                 IDictionary clientProperties = new Hashtable();
 

@@ -98,18 +98,17 @@ public class SmtpInfo : IConfigInitializable
     /// <returns>status message</returns>
     public string TestConnection()
     {
-        SmtpClient client = new SmtpClient(this.Server, Convert.ToInt32(this.Port));
-        if (!string.IsNullOrEmpty(this.Username) && !string.IsNullOrEmpty(this.Password))
-            client.Credentials = new NetworkCredential(this.Username, this.Password);
-        MailAddress sender = new MailAddress(this.FromAddress);
-        MailAddress recipient = new MailAddress(this.FromAddress);
-        MailMessage message = new MailMessage(sender, recipient);
-        message.Body = Resources.ManagerResources.TestEmail;
-        message.Subject = Resources.ManagerResources.TestEmail;
-
         string status = string.Format(Resources.ManagerResources.MailSentSuccessful, this.FromAddress);
         try
         {
+            SmtpClient client = new SmtpClient(this.Server, Convert.ToInt32(this.Port));
+            if (!string.IsNullOrEmpty(this.Username) && !string.IsNullOrEmpty(this.Password))
+                client.Credentials = new NetworkCredential(this.Username, this.Password);
+            MailAddress sender = new MailAddress(this.FromAddress);
+            MailAddress recipient = new MailAddress(this.FromAddress);
+            MailMessage message = new MailMessage(sender, recipient);
+            message.Body = Resources.ManagerResources.TestEmail;
+            message.Subject = Resources.ManagerResources.TestEmail;
             client.Send(message);
         }
         catch (Exception ex)

@@ -1,10 +1,13 @@
 using System;
 using System.Collections;
+using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Runtime.Remoting;
 using System.Runtime.Remoting.Channels;
 using System.Runtime.Remoting.Channels.Tcp;
+using System.Runtime.Remoting.Messaging;
+using System.Security.Cryptography;
 using ESRI.ArcGIS.RemotingChannel;
 using Xunit;
 
@@ -34,7 +37,7 @@ namespace CSharp.Tests
             listener.Stop();
 
             IDictionary properties = new Hashtable { { "name", "secureServer" }, { "port", port }, { "bindTo", "127.0.0.1" } };
-            SecureServerChannelSinkProvider provider = new SecureServerChannelSinkProvider(new Hashtable { { "algorithm", "DES" } }, null);
+            SecureServerChannelSinkProvider provider = new SecureServerChannelSinkProvider(new Hashtable { { "algorithm", "AES" } }, null);
             provider.Next = new BinaryServerFormatterSinkProvider();
             _channel = new TcpServerChannel(properties, provider);
             ChannelServices.RegisterChannel(_channel, false);
@@ -79,7 +82,7 @@ namespace CSharp.Tests
         {
             BinaryClientFormatterSinkProvider formatter = new BinaryClientFormatterSinkProvider();
             if (clientName != null)
-                formatter.Next = new SecureClientChannelSinkProvider(clientName, "DES");
+                formatter.Next = new SecureClientChannelSinkProvider(clientName, "AES");
             // a higher priority than the manager's channel makes this one carry the call
             TcpClientChannel channel = new TcpClientChannel(new Hashtable { { "name", "client" + uri }, { "priority", "100" } }, formatter);
             ChannelServices.RegisterChannel(channel, false);
@@ -92,6 +95,36 @@ namespace CSharp.Tests
             {
                 ChannelServices.UnregisterChannel(channel);
             }
+        }
+
+        // the key exchange as the server sink answers it: the shared key encrypted (OAEP) to the client's public key
+        private static byte[] ExchangeKey(IServerChannelSink sink, string clientName)
+        {
+            RSACryptoServiceProvider rsa = new RSACryptoServiceProvider();
+            TransportHeaders request = new TransportHeaders();
+            request["sc_TransactionType"] = "1";
+            request["sc_PublicKey"] = rsa.ToXmlString(false);
+            request["sc_Message"] = clientName;
+            IMessage responseMessage;
+            ITransportHeaders response;
+            Stream responseStream;
+            sink.ProcessMessage(null, null, request, null, out responseMessage, out response, out responseStream);
+            return rsa.Decrypt(Convert.FromBase64String((string)response["sc_SharedKey"]), true);
+        }
+
+        // with no settings each exchange gets an AES key of its own, so no client reads another's messages; a client
+        // name set in the settings takes the place of "ESRI.Manager"
+        [Fact]
+        public void EachKeyExchangeGetsAKeyOfItsOwnForTheSetClientName()
+        {
+            IServerChannelSink sink = new SecureServerChannelSinkProvider(new Hashtable(), null).CreateSink(null);
+            byte[] first = ExchangeKey(sink, "ESRI.Manager");
+
+            Assert.Equal(32, first.Length);
+            Assert.NotEqual(first, ExchangeKey(sink, "ESRI.Manager"));
+            IServerChannelSink named = new SecureServerChannelSinkProvider(new Hashtable { { "clientName", "Site.Of.Ours" } }, null).CreateSink(null);
+            Assert.Equal(32, ExchangeKey(named, "Site.Of.Ours").Length);
+            Assert.Throws<SecureRemotingException>(() => ExchangeKey(named, "ESRI.Manager"));
         }
     }
 }

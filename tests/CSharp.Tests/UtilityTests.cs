@@ -79,5 +79,12 @@ namespace CSharp.Tests
             Assert.Contains("ErrorMessageAndExceptionJsonSurviveAJavascriptCall", (string)json["StackTrace"]);
             Assert.Equal("disk full", ((Dictionary<string, object>)json["InnerException"])["Message"]);
         }
+
+        // a test mail from the default settings, which name no sender, fails with its message and throws nothing
+        [Fact]
+        public void ATestMailThatCannotBeMadeGivesItsMessage()
+        {
+            Assert.StartsWith("The test email could not be sent: ", new SmtpInfo().TestConnection());
+        }
     }
 }

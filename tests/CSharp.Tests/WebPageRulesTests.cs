@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Web;
+using System.Xml;
 using ESRI.ArcGIS.ADF.ApplicationBuilder;
 using ESRI.ArcGIS.ADF.Web.UI.WebControls;
 using Xunit;
@@ -56,6 +57,22 @@ namespace CSharp.Tests
             Assert.Contains("<esriComment><esriMapElementComment><esri:Toc ID=\"Toc1\" runat=\"server\" /></esriMapElementComment></esriComment>", xml);
             Assert.Contains("<esriDataBindindExpression><![CDATA[ Eval(\"Name\") ]]></esriDataBindindExpression>", xml);
             Assert.Equal(form, AspxFileScrubber.DeScrubWebFormText(xml));
+        }
+
+        // A map element turned off while the page is edited as XML is wrapped in the plain comment element; turned on
+        // again, it takes the wrapper's place.
+        [Fact]
+        public void AWrappedMapElementIsUnwrappedInPlace()
+        {
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml("<form><br /><Toc ID=\"Toc1\" /><hr /></form>");
+            XmlNode toc = doc.DocumentElement.ChildNodes[1];
+
+            AspxXmlHelper.InsertSimpleXmlCommentAroundNode(doc, toc);
+            Assert.Equal("esriXmlComment", toc.ParentNode.LocalName);
+            AspxXmlHelper.RemoveSimpleXmlCommentAroundNode(doc, toc);
+
+            Assert.Equal("<form><br /><Toc ID=\"Toc1\" /><hr /></form>", doc.OuterXml);
         }
 
         // The page's Register directives give its tag prefixes with their namespace and assembly (a user control's

@@ -142,9 +142,10 @@ Public Class SelectLayersStepTests
         Send("MapServicesPropertiesPanel", "EventArg=propertyChange&propertyID=Transparency&oldValue=0&newValue=40&properties=[]")
         Send("MapServicesPropertiesPanel", "EventArg=propertyChange&propertyID=ImageFormat&oldValue=PNG32&newValue=JPG&properties=[]")
         Dim renamed As String = Send("MapServicesPropertiesPanel", "EventArg=propertyChange&propertyID=Name&oldValue=World&newValue=Earth&properties=[]")
+        Send("MapServicesPropertiesPanel", "EventArg=propertyChange&propertyID=Name&oldValue=Earth&newValue=Globe&properties=[]")
 
         Assert.Contains("<span>Earth</span>", renamed)
-        Dim shown As String = Send("SelectedMapServicesTree", "EventArg=nodeSelected&NodeID=" & NodeID(Load(), "Earth"))
+        Dim shown As String = Send("SelectedMapServicesTree", "EventArg=nodeSelected&NodeID=" & NodeID(Load(), "Globe"))
         Assert.Contains("""PropertyID"":""Transparency"",""LabelText"":""Transparency:"",""TextBoxValue"":""40""", shown)
         Assert.Contains("""Value"":""JPG""", shown)
     End Sub
@@ -179,6 +180,7 @@ Public Class SelectLayersStepTests
         AddService("0/0")
 
         Dim reply As String = Send("btnSetMapCustomExtent", "minXString=-10&minYString=-20&maxXString=30&maxYString=40")
+        Dim emptyBox As String = Send("btnSetMapCustomExtent", "minXString=&minYString=-20&maxXString=30&maxYString=40")
         Dim custom As String = Load()
         Send("btnClearMapExtent", "")
         Dim cleared As String = Load()
@@ -186,6 +188,8 @@ Public Class SelectLayersStepTests
         Assert.Contains("OnSetMapExtentSuccess();", reply)
         Assert.Matches("id=""rdoUseCustomExtent""[^>]*checked", custom)
         Assert.Matches("value=""-20""[^>]*id=""txtLeftY""", custom)
+        Assert.DoesNotContain("OnSetMapExtentSuccess();", emptyBox)
+        Assert.Matches("value=""-10""[^>]*id=""txtLeftX""", custom)
         Assert.Matches("id=""rdoUseDefaultExtent""[^>]*checked", cleared)
     End Sub
 

@@ -185,12 +185,10 @@ Public Class WebApplicationWizardTests
     End Sub
 
     ''' <summary>What the upload frame's form sends: its fields and the chosen file as multipart/form-data.</summary>
-    Private Function Upload(fileName As String, folder As String) As String
+    Private Function Upload(fileName As String) As String
         Const page As String = Steps & "ImageUpload.aspx"
         Dim fields As Dictionary(Of String, String) = ManagerSiteFixture.HiddenFields(_site.Fetch(page))
         fields("btnUpload") = "Upload"
-        fields("directoryPhysicalPath") = folder
-        fields("imagesSubFolder") = "images"
         Dim boundary As String = "----" & Guid.NewGuid().ToString("N")
         Dim body As New StringBuilder()
         For Each field As KeyValuePair(Of String, String) In fields
@@ -201,18 +199,39 @@ Public Class WebApplicationWizardTests
         Return _site.Send(page, body.ToString(), "multipart/form-data; boundary=" & boundary)
     End Function
 
-    ' The navigation configurator's upload frame stores an image in the images folder of the web application; other
-    ' files are refused.
+    ' The navigation configurator's upload frame stores an image in the images folder of the web application that the
+    ' wizard edits, whatever folder fields the frame posts; other files are refused.
     <Fact>
     Public Sub AnUploadedImageIsStoredAndOtherFilesRefused()
-        Dim folder As String = Path.Combine(_site.AppsFolder, "Uploads")
-        Try
-            Assert.Contains("UploadSuccess('arrow.png');", Upload("arrow.png", folder))
-            Assert.Equal("image bytes", File.ReadAllText(Path.Combine(folder, "images", "arrow.png")))
-            Assert.Contains("UploadFailure('Please enter a valid image file (gif, jpg or png).');", Upload("notes.txt", folder))
-            Assert.False(File.Exists(Path.Combine(folder, "images", "notes.txt")))
-        Finally
-            If Directory.Exists(folder) Then Directory.Delete(folder, True)
-        End Try
+        CreateApplication("Uploads")
+        File.Delete(Path.Combine(_site.Root, "003_ASP", "src", "Framework", "images", "applications", "localhost_8080_Uploads.png"))
+        StartWizard(_site.SiteID("Uploads"))
+        Dim folder As String = Path.Combine(_site.AppsFolder, "Uploads", "images")
+
+        Assert.Contains("UploadSuccess('arrow.png');", Upload("arrow.png"))
+        Assert.Equal("image bytes", File.ReadAllText(Path.Combine(folder, "arrow.png")))
+        Assert.Contains("UploadFailure('Please enter a valid image file (gif, jpg or png).');", Upload("notes.txt"))
+        Assert.False(File.Exists(Path.Combine(folder, "notes.txt")))
+    End Sub
+
+    ' A separate service picked for the overview map goes into a resource manager of its own, and the map keeps its
+    ' services.
+    <Fact>
+    Public Sub TheOverviewMapTakesASeparateServiceAndTheMapKeepsItsOwn()
+        StartWizard()
+        Dim validation As String = Validate("Lagoon")
+        AddMapServices("0/0")
+        PageMethod(Steps & "SelectMapElementsStep.aspx/ToggleMapElementVisibility", "{""mapElementName"":""OverviewMap"",""isVisible"":true,""randomNumber"":""1""}")
+        Dim fields As Dictionary(Of String, String) = ManagerSiteFixture.HiddenFields(_site.Fetch(Steps & "SelectMapElementsStep.aspx"))
+        StepCallback("SelectMapElementsStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=DataSource&itemValue=0&contentsDivId=c&itemDisplayName=d", fields)
+        StepCallback("SelectMapElementsStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=Folder&itemValue=0/1&contentsDivId=c&itemDisplayName=City", fields)
+        StepCallback("SelectMapElementsStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=okClicked&itemType=MapResource&itemValue=0/1/1", fields)
+        Finish("Lagoon", validation)
+        File.Delete(Path.Combine(_site.Root, "003_ASP", "src", "Framework", "images", "applications", "localhost_8080_Lagoon.png"))
+
+        Dim page As String = PageOf("Lagoon")
+        Assert.Contains("<esri:OverviewMap ID=""OverviewMap1"" runat=""server"" MapResourceManager=""MapResourceManager2"" OverviewMapResource=""Parcels""", page)
+        Assert.Matches("ID=""MapResourceManager1"" runat=""server"">\s*<ResourceItems>\s*<esri:MapResourceItem [^>]*Name=""World""", page)
+        Assert.Matches("ID=""MapResourceManager2"" runat=""server"">\s*<ResourceItems>\s*<esri:MapResourceItem [^>]*Name=""Parcels""", page)
     End Sub
 End Class

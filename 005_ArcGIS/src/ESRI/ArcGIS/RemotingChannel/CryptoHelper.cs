@@ -9,7 +9,7 @@ namespace ESRI.ArcGIS.RemotingChannel
     internal class CryptoHelper
     {
         /// <summary>
-        /// Creates a provider of the named symmetric algorithm (e.g. "DES") with a new key and IV.
+        /// Creates a provider of the named symmetric algorithm (e.g. "AES") with a new key and IV.
         /// </summary>
         public static SymmetricAlgorithm GetNewSymmetricProvider(string algorithm)
         {

@@ -50,7 +50,7 @@ namespace ESRI.ArcGIS.RemotingChannel
 		#region Private Methods
 		private void SendMessageToServer(System.Runtime.Remoting.Messaging.IMessage msg,ITransportHeaders requestHeaders ,System.IO.Stream requestStream,out ITransportHeaders responseHeaders,out System.IO.Stream responseStream)
 		{
-			SymmetricAlgorithm _provider = ObtainSharedKey(msg);
+			SymmetricAlgorithm _provider = ObtainSharedKey(msg, requestHeaders);
 			requestStream = SetupEncryptedMessage(requestHeaders, requestStream,_provider );
 
 			_next.ProcessMessage(msg,requestHeaders, requestStream,out responseHeaders, out responseStream);
@@ -102,13 +102,13 @@ namespace ESRI.ArcGIS.RemotingChannel
 			if (iv == null || iv == String.Empty ) throw new SecureRemotingException("Expected shared IV from server.");
 
 			SymmetricAlgorithm _provider = CryptoHelper.GetNewSymmetricProvider(_algorithm);
-			_provider.Key = _rsaProvider.Decrypt(Convert.FromBase64String(key), false);
-			_provider.IV = _rsaProvider.Decrypt(Convert.FromBase64String(iv), false);
+			_provider.Key = _rsaProvider.Decrypt(Convert.FromBase64String(key), true);
+			_provider.IV = _rsaProvider.Decrypt(Convert.FromBase64String(iv), true);
 
 			return _provider;
 		}	
 
-		private SymmetricAlgorithm ObtainSharedKey(System.Runtime.Remoting.Messaging.IMessage msg)
+		private SymmetricAlgorithm ObtainSharedKey(System.Runtime.Remoting.Messaging.IMessage msg, ITransportHeaders requestHeaders)
 		{
 			TransportHeaders responseHeaders = new TransportHeaders();
 
@@ -117,6 +117,8 @@ namespace ESRI.ArcGIS.RemotingChannel
 			ITransportHeaders _responseHeaders;
 			System.IO.Stream _responseStream;
 			_next.ProcessMessage(msg,responseHeaders, responseStream, out _responseHeaders, out _responseStream);
+			// the message names the key that the server made for this exchange
+			requestHeaders[CommonHeaders.ID] = _responseHeaders[CommonHeaders.ID];
 
 			return ProcessSharedKeyResponse(_responseHeaders);
 		}

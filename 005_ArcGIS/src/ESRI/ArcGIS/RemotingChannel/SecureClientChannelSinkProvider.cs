@@ -10,7 +10,7 @@ namespace ESRI.ArcGIS.RemotingChannel
     {
         IClientChannelSinkProvider _next = null;
         string _msg = string.Empty;
-        string _algorithm = "DES";
+        string _algorithm = "AES";
 
         /// <param name="msg">Name of the client application the server checks.</param>
         /// <param name="algorithm">Name of the symmetric algorithm shared with the server.</param>

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Security.Cryptography;
 using System.IO;
 using System.Runtime.Remoting.Messaging;
@@ -9,13 +10,16 @@ namespace ESRI.ArcGIS.RemotingChannel
   internal class SecureServerChannelSink : BaseChannelSinkWithProperties,IServerChannelSink
   {
     private readonly IServerChannelSink _next = null;
-    static string _algorithm = "DES";
-    private SymmetricAlgorithm _Provider = null;
+    static string _algorithm = "AES";
+    private readonly string _clientName;
+    // the key of each key exchange, by its transaction id, until the client's message uses it
+    private readonly Dictionary<string, SymmetricAlgorithm> _Providers = new Dictionary<string, SymmetricAlgorithm>();
 
-    public SecureServerChannelSink(IServerChannelSink nextSink, string algorithm)
+    public SecureServerChannelSink(IServerChannelSink nextSink, string algorithm, string clientName)
     {
       _next = nextSink;
       _algorithm = algorithm;
+      _clientName = clientName;
     }
 
     #region IServerChannelSink Members
@@ -45,6 +49,14 @@ namespace ESRI.ArcGIS.RemotingChannel
 
     private ServerProcessing ProcessEncryptedMessage(IServerChannelSinkStack sinkStack, System.Runtime.Remoting.Messaging.IMessage requestMsg, ITransportHeaders requestHeaders, System.IO.Stream requestStream, out System.Runtime.Remoting.Messaging.IMessage responseMsg, out ITransportHeaders responseHeaders, out System.IO.Stream responseStream)
     {
+      SymmetricAlgorithm _Provider;
+      string transactionID = (string)requestHeaders[CommonHeaders.ID];
+      lock (_Providers)
+      {
+        if (transactionID == null || !_Providers.TryGetValue(transactionID, out _Provider))
+          throw new SecureRemotingException("No shared key was made for this message.");
+        _Providers.Remove(transactionID);
+      }
       Stream encryptedRequestStream = CryptoHelper.GetDecryptedStream(requestStream, _Provider);
       requestStream.Close();
 
@@ -68,21 +80,24 @@ namespace ESRI.ArcGIS.RemotingChannel
       if (publicKey == null || publicKey == string.Empty)
         throw new SecureRemotingException("No public key found with which to encrypt the shared key.");
 
-            if (string.Compare(clientApplication, "ESRI.Manager", false) != 0)
+            if (string.Compare(clientApplication, _clientName, false) != 0)
             {
                 throw new SecureRemotingException("Unauthorized !!!"); 
             }
 
-      if (_Provider == null)
+      SymmetricAlgorithm _Provider = CryptoHelper.GetNewSymmetricProvider(_algorithm);
+      string transactionID = Guid.NewGuid().ToString();
+      lock (_Providers)
       {
-        _Provider = CryptoHelper.GetNewSymmetricProvider(_algorithm);
+        _Providers[transactionID] = _Provider;
       }
 
       rsaPovider.FromXmlString(publicKey);
-      byte[] enKey = rsaPovider.Encrypt(_Provider.Key, false);
-      byte[] enIV = rsaPovider.Encrypt(_Provider.IV, false);
+      byte[] enKey = rsaPovider.Encrypt(_Provider.Key, true);
+      byte[] enIV = rsaPovider.Encrypt(_Provider.IV, true);
       responseHeaders = new TransportHeaders();
       responseHeaders[CommonHeaders.Transaction] = ((int)SecureTransaction.SendingSharedKey).ToString();
+      responseHeaders[CommonHeaders.ID] = transactionID;
       responseHeaders[CommonHeaders.SharedKey] = Convert.ToBase64String(enKey);
       responseHeaders[CommonHeaders.SharedIV] = Convert.ToBase64String(enIV);
             responseMsg = null;

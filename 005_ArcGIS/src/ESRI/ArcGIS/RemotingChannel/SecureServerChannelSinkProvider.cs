@@ -7,7 +7,8 @@ namespace ESRI.ArcGIS.RemotingChannel
     public class SecureServerChannelSinkProvider : IServerChannelSinkProvider
     {
         IServerChannelSinkProvider _next = null;
-        string _algorithm = "DES";
+        string _algorithm = "AES";
+        string _clientName = "ESRI.Manager";
 
         public SecureServerChannelSinkProvider()
         {
@@ -23,6 +24,9 @@ namespace ESRI.ArcGIS.RemotingChannel
                     {
                         case "algorithm":
                             _algorithm = (string)dEntry.Value;
+                            break;
+                        case "clientName":
+                            _clientName = (string)dEntry.Value;
                             break;
                         default:
                             {
@@ -46,7 +50,7 @@ namespace ESRI.ArcGIS.RemotingChannel
                 if (nextSinkVal == null)
                     return null;
             }
-            return new SecureServerChannelSink(nextSinkVal, _algorithm);
+            return new SecureServerChannelSink(nextSinkVal, _algorithm, _clientName);
         }
 
         public void GetChannelData(IChannelDataStore channelData)
