@@ -36,11 +36,15 @@ Partial Public Class BrowserTests
         AddMapService()
         NextTo("SelectTasksStep")
         AddSearchAttributesTask()
+        ' the server renames its selected node: the task is clicked once every callback has answered (counted here)
+        CType(_driver, IJavaScriptExecutor).ExecuteScript("var send = XMLHttpRequest.prototype.send; window.openCallbacks = 0; " &
+            "XMLHttpRequest.prototype.send = function() { openCallbacks++; this.addEventListener('loadend', function() { openCallbacks--; }); return send.apply(this, arguments); };")
         _driver.FindElement(By.Id("btnAddFolder")).Click()
         ' the new folder's name typed in place
         DoubleClick(_wait.Until(Function(d) d.FindElement(By.XPath("//*[@id='SelectedTasks']//span[.='New Folder']"))))
         _driver.FindElement(By.CssSelector("#SelectedTasks input")).SendKeys(Keys.Control & "a" & Keys.Null & "Finders" & Keys.Enter)
-        _wait.Until(Function(d) d.FindElements(By.XPath("//*[@id='SelectedTasks']//span[.='Finders']")).Count = 1)
+        _wait.Until(Function(d) d.FindElements(By.XPath("//*[@id='SelectedTasks']//span[.='Finders']")).Count = 1 AndAlso
+                                CLng(CType(d, IJavaScriptExecutor).ExecuteScript("return openCallbacks")) = 0)
         _driver.FindElement(By.XPath("//*[@id='SelectedTasks']//span[.='Search Attributes']")).Click()
         ClickArrow("btnRight")
         _wait.Until(Function(d) d.FindElements(By.XPath("//*[@id='SelectedTasks']//li[span='Finders']//span[.='Search Attributes']")).Count = 1)
