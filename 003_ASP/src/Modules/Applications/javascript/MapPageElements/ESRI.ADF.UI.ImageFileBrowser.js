@@ -39,8 +39,9 @@ ESRI.ADF.UI.ImageFileBrowser.prototype = {
         this.get_element().style.display = 'none';
     },
 
-    // The upload page posts the file to the folder named in its hidden fields; after an upload it calls
-    // UploadSuccess or UploadFailure (its head script), which reach _onUploadSuccess and _onUploadFailure.
+    // The upload page posts the file, which the server stores in the images folder of the wizard's web application
+    // (the folder its hidden fields name); after an upload it calls UploadSuccess or UploadFailure (its head script),
+    // which reach _onUploadSuccess and _onUploadFailure.
     _onUploadFrameLoad: function() {
         var doc = $get(this._iframeID).contentWindow.document;
         var folder = doc.getElementById('directoryPhysicalPath'), subFolder = doc.getElementById('imagesSubFolder');
