@@ -47,13 +47,18 @@ Public Class WebApplicationWizardTests
             String.Format("hostName={0}&portNum={1}&virtualDir={2}&templateLanguage=MapViewer (C#)&templateLoaded=false", host, port, name))
     End Function
 
-    ''' <summary>Picks map services in the layers step's browser (the data source, then its folder City).</summary>
+    ''' <summary>Picks a map service in a step's services browser (the data source, then its folder City).</summary>
+    Private Sub PickMapService(stepName As String, fields As Dictionary(Of String, String), itemValue As String)
+        StepCallback(stepName, "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=DataSource&itemValue=0&contentsDivId=c&itemDisplayName=d", fields)
+        StepCallback(stepName, "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=Folder&itemValue=0/1&contentsDivId=c&itemDisplayName=City", fields)
+        StepCallback(stepName, "dataSourceDiscovery$ServicesBrowser", "EventArg=okClicked&itemType=MapResource&itemValue=" & itemValue, fields)
+    End Sub
+
+    ''' <summary>Picks map services in the layers step's browser.</summary>
     Private Sub AddMapServices(ParamArray itemValues As String())
         Dim fields As Dictionary(Of String, String) = ManagerSiteFixture.HiddenFields(_site.Fetch(Steps & "SelectLayersStep.aspx"))
         For Each itemValue As String In itemValues
-            StepCallback("SelectLayersStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=DataSource&itemValue=0&contentsDivId=c&itemDisplayName=d", fields)
-            StepCallback("SelectLayersStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=Folder&itemValue=0/1&contentsDivId=c&itemDisplayName=City", fields)
-            StepCallback("SelectLayersStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=okClicked&itemType=MapResource&itemValue=" & itemValue, fields)
+            PickMapService("SelectLayersStep", fields, itemValue)
         Next
     End Sub
 
@@ -223,9 +228,7 @@ Public Class WebApplicationWizardTests
         AddMapServices("0/0")
         PageMethod(Steps & "SelectMapElementsStep.aspx/ToggleMapElementVisibility", "{""mapElementName"":""OverviewMap"",""isVisible"":true,""randomNumber"":""1""}")
         Dim fields As Dictionary(Of String, String) = ManagerSiteFixture.HiddenFields(_site.Fetch(Steps & "SelectMapElementsStep.aspx"))
-        StepCallback("SelectMapElementsStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=DataSource&itemValue=0&contentsDivId=c&itemDisplayName=d", fields)
-        StepCallback("SelectMapElementsStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=browserItemDblClick&itemType=Folder&itemValue=0/1&contentsDivId=c&itemDisplayName=City", fields)
-        StepCallback("SelectMapElementsStep", "dataSourceDiscovery$ServicesBrowser", "EventArg=okClicked&itemType=MapResource&itemValue=0/1/1", fields)
+        PickMapService("SelectMapElementsStep", fields, "0/1/1")
         Finish("Lagoon", validation)
         File.Delete(Path.Combine(_site.Root, "003_ASP", "src", "Framework", "images", "applications", "localhost_8080_Lagoon.png"))
 
